@@ -15,7 +15,7 @@ Public Class MercadoPagoAPI
     Const Tls12 As SecurityProtocolType = 3072
     Const FormatoIdMesa As String = "00000000"
     Const Patron As String = "[^a-zA-Z0-9]" ' Matches anything other than a letter or digit.
-    Dim _baseUrl As String = "https://api.mercadopago.com/"
+    Dim _baseUrl As String = If(System.Configuration.ConfigurationManager.AppSettings("MercadoPagoURL"), "https://api.mercadopago.com/")
     Dim _accessToken As String = ""
     Dim sponsor_id As Integer = 0
     Dim sucursal_id As Integer = 0

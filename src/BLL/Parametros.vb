@@ -164,7 +164,7 @@ Public Class Parametros
         _ListaDeParametros.Add(New Parametros(-1, "Hay Nueva Versión del WS", ""))
 
 
-        Dim urlPath As String = "http://versiones.example/Version.xml"
+        Dim urlPath As String = If(ConfigurationManager.AppSettings("VersionURL"), "http://versiones.example/Version.xml")
 
         Try
 

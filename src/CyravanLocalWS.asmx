@@ -1,0 +1,1 @@
+<%@ WebService Language="VB" CodeBehind="CyravanLocalWS.asmx.vb" Class="DraraTor.CyravanLocalWS" %>
