@@ -9,7 +9,7 @@ RUN=$RAIZ/.run
 export LANG=C.UTF-8 LC_ALL=C.UTF-8 MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 "$RAIZ/servicio/detiene.sh" >/dev/null 2>&1 || true
-mkdir -p "$RUN/nginx-tmp" "$RUN/correo"
+mkdir -p "$RUN/nginx-tmp" "$RUN/correo"/{cur,new,tmp}
 
 espera_puerto() {  # host puerto segundos nombre
     for _ in $(seq 1 $(($3 * 5))); do
@@ -57,7 +57,7 @@ echo $! > "$RUN/servicios.pid"
 espera_puerto 127.0.0.1 8091 60 "outside-services stand-in"
 
 # 6. Mail: every message received lands in .run/correo (a maildir)
-nohup python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox "$RUN/correo" >"$RUN/correo.log" 2>&1 &
+nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox "$RUN/correo" >"$RUN/correo.log" 2>&1 &
 echo $! > "$RUN/correo.pid"
 espera_puerto 127.0.0.1 2525 30 "mail stand-in"
 
