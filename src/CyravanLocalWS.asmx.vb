@@ -40,7 +40,7 @@ Public Class CyravanLocalWS
     Public Function TraeGrupos(ByVal EstaFamilia As String) As List(Of BLL.Grupos)
         Dim ElGrupo As New BLL.Grupos
         Dim Grupos As New List(Of BLL.Grupos)
-        Grupos = ElGrupo.Grupo(EstaFamilia)
+        Grupos = ElGrupo.ListaDeGrupos(EstaFamilia)
         Return Grupos
     End Function
     <WebMethod()> _
@@ -75,7 +75,7 @@ Public Class CyravanLocalWS
     Public Function EditaCliente(ByVal IdCliente As Integer, ByVal Nombre As String, ByVal Apellidos As String, ByVal Telefono As String, ByVal Calle As String, ByVal Numero As String, ByVal NumeroInterior As String, ByVal EntreCalle1 As String, ByVal EntreCalle2 As String, ByVal Colonia As String, ByVal CP As String, ByVal Email As String, ByVal Observaciones As String) As String
         Dim ESteCliente As New BLL.Clientes
         Dim Respuesta As String = ""
-        Respuesta = ESteCliente(IdCliente, Nombre, Apellidos, Telefono, Calle, Numero, NumeroInterior, EntreCalle1, EntreCalle2, Colonia, CP, Email, Observaciones)
+        Respuesta = ESteCliente.EditaCliente(IdCliente, Nombre, Apellidos, Telefono, Calle, Numero, NumeroInterior, EntreCalle1, EntreCalle2, Colonia, CP, Email, Observaciones)
         Return Respuesta
     End Function
     <WebMethod()> _
@@ -195,7 +195,7 @@ Public Function ActualizaEstacion(ByVal esAlta As Integer, ByVal esBaja As Integ
         Public Function TraeMesasActivas(ByVal IdEmpleado As Integer) As List(Of BLL.Mesas)
         Dim ESaMesa As New BLL.Mesas
         Dim Mesas As New List(Of BLL.Mesas)
-        Mesas = ESaMesa(IdEmpleado)
+        Mesas = ESaMesa.ListaDeMesas(IdEmpleado)
         Return Mesas
     End Function
     <WebMethod()> _

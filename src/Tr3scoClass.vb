@@ -27,11 +27,11 @@ Public Class Tr3scoClass
         LosParametros = CType(losParams.ListaDeParametros, List(Of BLL.Parametros))
 
         ' These configuration values replace the field defaults when the object is built.
-        BaseUrl = CStr(losParams.Item(481)).Trim
-        branchId = CStr(losParams.Item(485)).Trim
-        usuario = CStr(losParams.Item(482)).Trim
-        pass = CStr(losParams.Item(483)).Trim
-        appKey = CStr(losParams.Item(484)).Trim
+        BaseUrl = CStr(losParams(481)).Trim
+        branchId = CStr(losParams(485)).Trim
+        usuario = CStr(losParams(482)).Trim
+        pass = CStr(losParams(483)).Trim
+        appKey = CStr(losParams(484)).Trim
     End Sub
 
     Public Function GenereaQRPago(idMesa As Integer, total As Double, propina As Double) As String

@@ -24,9 +24,9 @@ Public Class ZaviaClass
 
         g = New BLL.Parametros
         param = g.ListaDeParametros
-        BaseUrl = g.Valor(471)
-        UsuarioZavia = g.Valor(472)
-        PasswordZavia = g.Valor(473)
+        BaseUrl = g(471)
+        UsuarioZavia = g(472)
+        PasswordZavia = g(473)
 
         ' Endpoint names are appended straight to BaseUrl, so it must end in "/". An empty URL
         ' parameter makes Substring throw here.
@@ -210,14 +210,14 @@ Public Class ZaviaClass
         Dim res As String = ""
         ' Parameter 475 must name an existing payment method. It is checked before charging so an
         ' accepted charge can always be recorded as a payment.
-        If g.Valor(475).Length = 0 Then
+        If g(475).Length = 0 Then
             res = "No existe la forma de pago de cargo a habitación Zavia !!!"
             Return res
         End If
 
         Dim AFP As New CyravanDataSetTableAdapters.FPagosTableAdapter
         Dim fp As New CyravanDataSet.FPagosDataTable
-        AFP.FillByCodFPago(fp, g.Valor(475))
+        AFP.FillByCodFPago(fp, g(475))
         If fp.Rows.Count = 0 Then
             res = "No existe la forma de pago de cargo a habitación Zavia !!!"
             Return res

@@ -448,11 +448,13 @@ INSERT INTO Numeros (IdNumero, Valor) VALUES (2, 0)
 INSERT INTO Numeros (IdNumero, Valor) VALUES (3, 0)
 INSERT INTO Numeros (IdNumero, Valor) VALUES (4, 0)
 INSERT INTO Numeros (IdNumero, Valor) VALUES (14, 0)
+INSERT INTO Numeros (IdNumero, Valor) VALUES (7, 0)
+INSERT INTO Numeros (IdNumero, Valor) VALUES (12, 0)
 GO
 
 -- The register. TraeCaja falls back to the row whose Descripcion is the server's machine name:
 -- rename it to that name (or set its printer) when the installation is set up.
-INSERT INTO Cajas (IdCaja, Descripcion, IdPrecioEspecial, ImpresoraCheques) VALUES (1, 'Caja 1', NULL, NULL)
+INSERT INTO Cajas (IdCaja, Descripcion, IdPrecioEspecial, ImpresoraCheques) VALUES (1, HOST_NAME(), NULL, NULL)
 GO
 
 -- Parameters, in IdParametro order: Productos reads the 4th and 5th rows of SELECT * FROM Parametros

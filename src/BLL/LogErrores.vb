@@ -50,7 +50,7 @@ Public Module LogErrores
     ''' Row 3 of Numeros gives IdCliente and any other returned row gives IdUnidad. Failures are
     ''' swallowed, so the ByRef values stay as they were.
     ''' </summary>
-    Private Sub LeeClienteyUnidad(ByRef IdCliente As Integer, ByRef IdUnidad As Integer)
+    Friend Sub LeeClienteyUnidad(ByRef IdCliente As Integer, ByRef IdUnidad As Integer)
 
         Dim Conn As New SqlConnection(_EstaConn)
         Dim Cmd As New SqlCommand

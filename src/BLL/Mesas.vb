@@ -730,7 +730,7 @@ Public Class Mesas
         Dim SigueCerrando As Boolean = True
         ' Parameter 105 is a comma list of caja ids. When this table's caja is listed, no cheque
         ' is printed and the close goes straight to the status update.
-        Dim ImprimeEnEstaCaja As Boolean = Not EsCajaQueNoImprime(p.Item(105), EstaCaja)     '105 = Cajas que no imprimen cheque
+        Dim ImprimeEnEstaCaja As Boolean = Not EsCajaQueNoImprime(p(105), EstaCaja)     '105 = Cajas que no imprimen cheque
 
         ' When printing, SigueCerrando starts False, so the table is marked closed only if the
         ' report step returns no message.
@@ -1195,7 +1195,7 @@ Public Class Mesas
             losParametros = pa.ListaDeParametros
             ' When parameter 470 is "S" and the table's row shows CuentaAbierta, the folio is
             ' closed through AbreCierraFolio and the flag cleared.
-            If pa.Item(470) = "S" Then
+            If pa(470) = "S" Then
                 Dim ta As New DraraTor.CyravanDataSetTableAdapters.ZaviaTableAdapter
                 Dim ds As New CyravanDataSet.ZaviaDataTable
                 ta.FillByUnIdMesa(ds, iMesa)
