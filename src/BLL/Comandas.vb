@@ -503,6 +503,7 @@ Public Class Comandas
             If IdMesaDestino <> 0 Then
                 SumaMesa(IdMesaDestino)
             End If
+            SumaMesa(IdMesaChecada)
             If conn.State = ConnectionState.Open Then
                 conn.Close()
             End If
@@ -556,6 +557,7 @@ Public Class Comandas
         Else
             If IdMesaChecada <> IdMesa Then
                 EstaRespuesta.NuevoIdMesa = IdMesaChecada
+                IdMesa = IdMesaChecada
             End If
         End If
 
@@ -1828,6 +1830,7 @@ Public Class Comandas
         Else
             If IdMesaChecada <> IdMesa Then
                 EstaRespuesta.NuevoIdMesa = IdMesaChecada
+                IdMesa = IdMesaChecada
             End If
         End If
         ' CualPersona 0 moves every person except person 1. Any other value moves only that
@@ -2246,11 +2249,11 @@ Public Class Comandas
                 End Try
             Next
         Else
-            ' Agregar is negative here, so the DELETE over the free rows of this table and window
-            ' runs -Agregar times.
+            ' Agregar is negative here: each of the -Agregar passes deletes one free row (the
+            ' newest) of this table and window.
             For y As Integer = 1 To 0 - Agregar
                 Try
-                    cmd1.CommandText = "DELETE Comandas WHERE " & TipoProductoGratis
+                    cmd1.CommandText = "DELETE Comandas WHERE IdComanda = (SELECT MAX(IdComanda) FROM Comandas WHERE " & TipoProductoGratis & ")"
                     cmd1.ExecuteNonQuery()
                 Catch ex As Exception
                     regreso &= "Error en nxm al quitar" & vbCrLf & ex.Message
