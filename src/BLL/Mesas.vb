@@ -1549,7 +1549,7 @@ Public Class Mesas
             cmd.Parameters.AddWithValue("@Mesa", mesa)
             ' A table name can belong to only one station, and the check compares the trimmed
             ' name.
-            cmd.CommandText = "SELECT COUNT(*) FROM EstacionesMesas WHERE Mesa = @MesaBuscada"
+            cmd.CommandText = "SELECT TOP 1 IdEstacion FROM EstacionesMesas WHERE Mesa = @MesaBuscada"
             Dim mesaEstacion As Integer = -1
             Try
                 mesaEstacion = cmd.ExecuteScalar

@@ -185,6 +185,7 @@ Public Class Parametros
                 BytesRead = BytesRead + ReadBytes
                 BytesToRead = BytesToRead - ReadBytes
             End While
+            response.Close()
 
             Dim myContent As String
             myContent = System.Text.Encoding.ASCII.GetString(ReadBuffer)
