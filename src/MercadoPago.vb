@@ -98,6 +98,7 @@ Public Class MercadoPagoAPI
 
         ' Read the content fully up to the end.  
         completeText = reader.ReadToEnd()
+        response.Close()
 
         Return JsonConvert.DeserializeObject(completeText)
 
@@ -154,6 +155,7 @@ Public Class MercadoPagoAPI
 
         ' Read the content fully up to the end.  
         completeText = reader.ReadToEnd()
+        response.Close()
 
         Return JsonConvert.DeserializeObject(completeText)
 
@@ -192,6 +194,7 @@ Public Class MercadoPagoAPI
 
         ' Read the content fully up to the end.  
         completeText = reader.ReadToEnd()
+        response.Close()
 
         Return JsonConvert.DeserializeObject(completeText)
 

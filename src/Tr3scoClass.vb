@@ -280,6 +280,7 @@ Public Class Tr3scoClass
             wr = CType(web.GetResponse(), HttpWebResponse)
 
             texto = (New StreamReader(wr.GetResponseStream())).ReadToEnd
+            wr.Close()
 
         Catch ex As System.Net.WebException
             ' A WebException covers transport failures and non-success HTTP statuses raised by

@@ -273,6 +273,7 @@ Public Class ZaviaClass
             Dim sr As StreamReader = New StreamReader(response.GetResponseStream())
 
             respuesta = sr.ReadToEnd()
+            response.Close()
         Catch ex As WebException
             If ex.Response IsNot Nothing Then
                 Dim sr As StreamReader = New StreamReader(ex.Response.GetResponseStream())
