@@ -22,7 +22,7 @@ espera_puerto() {  # host puerto segundos nombre
 
 # 1. What a new machine lacks
 faltan=()
-for p in mono-complete mono-fastcgi-server4 nginx cups printer-driver-cups-pdf python3-aiosmtpd postgresql; do
+for p in mono-complete mono-fastcgi-server4 nginx cups printer-driver-cups-pdf python3-aiosmtpd postgresql poppler-utils zbar-tools; do
     dpkg -s "$p" >/dev/null 2>&1 || faltan+=("$p")
 done
 if ((${#faltan[@]})); then

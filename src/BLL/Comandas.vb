@@ -1031,8 +1031,8 @@ Public Class Comandas
                                     Copias = r2("Copias")
                                 End If
                                 ConfigureCrystalReports(myReport2DocumentMaestra, EsteIdMesa, IdCaja, 0, _
-                                                        "A", r2("NombreEnEstacion").ToString, CualImpresora, IdEmpleado, _
-                                                        Copias, 1)
+                                                        "A", r2("NombreEnEstacion").ToString, r2("NombreEnEstacion").ToString, CualImpresora, IdEmpleado, _
+                                                        Copias)
                                 If CualImpresora.Length > 0 Then
                                     EstaRespuesta.MensajeError = CualImpresora
                                     If conn.State = ConnectionState.Open Then
@@ -1085,8 +1085,8 @@ Public Class Comandas
                                     Copias = r2("Copias")
                                 End If
                                 ConfigureCrystalReports(myReport2DocumentMaestra, EsteIdMesa, IdCaja, 0, _
-                                                        "B", r2("NombreEnEstacion").ToString, CualImpresora, IdEmpleado, _
-                                                        Copias, 1)
+                                                        "B", r2("NombreEnEstacion").ToString, r2("NombreEnEstacion").ToString, CualImpresora, IdEmpleado, _
+                                                        Copias)
                                 If CualImpresora.Length > 0 Then
                                     EstaRespuesta.MensajeError &= CualImpresora
                                     If conn.State = ConnectionState.Open Then

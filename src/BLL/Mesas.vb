@@ -769,7 +769,7 @@ Public Class Mesas
                                             VALUES(" & EsteIdMesa & "," & EstaCaja & "," & esIdEmpleado & "); SELECT @@EsteCheque;"
         Try
             ' This is assigned before ConfigureCrystalReports runs because InsertaCodigoQRCF,
-            ' InsertaCodigoQRFacturacionIC and InsertaQROlaPago read this field, not the table's
+            ' InsertaCodigoQRFacturacionIC, InsertaQRMercadoPago and InsertaQROlaPago read this field, not the table's
             ' NumCheque.
             NumeroCheque = cmd.ExecuteScalar()
         Catch EX As Exception
@@ -1041,7 +1041,7 @@ Public Class Mesas
         Dim ta As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
         Dim ds As New CyravanDataSet.FPagosDataTable
         ta.Fill(ds)
-        ' Gathers the ids of payment forms whose CodFPago matches parameter 404, 486 or 492, each
+        ' Gathers the ids of payment forms whose CodFPago matches parameter 404, 486 or 495, each
         ' in brackets, such as "[3][12]". The brackets keep id 1 from matching inside "[12]".
         Dim SolamenteVales As String = ""
         For Each dr As CyravanDataSet.FPagosRow In ds.Rows
@@ -1051,7 +1051,7 @@ Public Class Mesas
             If Not String.IsNullOrEmpty(LeeParametro(486)) AndAlso dr.CodFPago = LeeParametro(486) Then
                 SolamenteVales &= "[" & dr.IdFPago & "]"
             End If
-            If Not String.IsNullOrEmpty(LeeParametro(492)) AndAlso dr.CodFPago = LeeParametro(492) Then
+            If Not String.IsNullOrEmpty(LeeParametro(495)) AndAlso dr.CodFPago = LeeParametro(495) Then
                 SolamenteVales &= "[" & dr.IdFPago & "]"
             End If
         Next
@@ -1185,6 +1185,8 @@ Public Class Mesas
         Catch ex As Exception
             RESULTA = "Error al pagar mesa:\n" & ex.Message
             LogErrores.EscribeError(RESULTA, "O")
+            cmd.CommandText = "DELETE MesasBloqueadas WHERE IdMesa = " & iMesa
+            cmd.ExecuteNonQuery()
         Finally
             ' conn must be closed here because ImprimeAlPagar opens the same connection again. The
             ' follow-up and the printing sit in the Finally, so they also run when the payment
@@ -2001,6 +2003,7 @@ Public Class Mesas
     ''' </summary>
     Private Function ConfigureCrystalReports(ByVal EsteIdMesa As Integer, ByVal EsteNumeroDeCheque As Integer, ByVal NombreImpresora As String, ByVal PorPersona As Boolean) As String
         Dim RESULTA As String = ""
+        NumeroCheque = EsteNumeroDeCheque
 
         Dim m As New Comandas
         Dim rp As Object = Nothing
@@ -2090,18 +2093,23 @@ Public Class Mesas
         c.Add(EsteIdMesa)
 
         m.LlenaParametros(rp, c, "EstaMesa")
+        c.Clear()
 
         c.Add(LeeParametro(1))
         m.LlenaParametros(rp, c, "NomResto")
+        c.Clear()
 
         c.Add(LeeParametro(2) & vbCrLf & LeeParametro(3))
         m.LlenaParametros(rp, c, "DatosFiscales")
+        c.Clear()
 
         c.Add(EsteNumeroDeCheque)
         m.LlenaParametros(rp, c, "EsteCheque")
+        c.Clear()
 
         c.Add(LeeParametro(10))
         m.LlenaParametros(rp, c, "MensajeEnCheques")
+        c.Clear()
 
         ChecaTiposDeCambio(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument))
         ' Leyenda de facturacion de la Unidad y JefeDeUnidad
@@ -2129,8 +2137,8 @@ Public Class Mesas
             Dim rutaarchvio As String = ""
 
             Try
-                Dim directorioCheques As New System.IO.DirectoryInfo(HttpContext.Current.Request.MapPath("\App_Data"))
-                Dim directorioImagenes As New System.IO.DirectoryInfo(HttpContext.Current.Request.MapPath("\App_Data\images"))
+                Dim directorioCheques As New System.IO.DirectoryInfo(HttpContext.Current.Request.MapPath("/App_Data"))
+                Dim directorioImagenes As New System.IO.DirectoryInfo(HttpContext.Current.Request.MapPath("/App_Data/images"))
 
                 Try
                     ' Earlier exports are deleted first so App_Data keeps only the latest, and
@@ -2151,7 +2159,7 @@ Public Class Mesas
                 End Try
 
                 If (NombreImpresora = "HTML") Or (NombreImpresora = "PNG") Then
-                    rutaarchvio = HttpContext.Current.Request.MapPath("\App_Data\" & DateTime.Now.ToString("HHmmssfff") & "Cheque.html")
+                    rutaarchvio = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.html")
                     If NombreImpresora = "PNG" Then
 
                         ' PaperSize is in hundredths of an inch, so this is 2.55 by 50 inches with
@@ -2174,7 +2182,7 @@ Public Class Mesas
                         Return ConvierteHTML(System.IO.File.ReadAllText(rutaarchvio), "Imagen.jpg", rp)
                     End If
                 Else
-                    rutaarchvio = HttpContext.Current.Request.MapPath("\App_Data\" & DateTime.Now.ToString("HHmmssfff") & "Cheque.pdf")
+                    rutaarchvio = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.pdf")
                     CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, rutaarchvio)
                 End If
 
@@ -2281,8 +2289,7 @@ Public Class Mesas
                     ' evaluates to 620.
                     CadenaEval = CadenaEval.Replace(varsol, Math.Round(RowMesa.Total, 0))
                 ElseIf varsol = "[NumCheque]" Then
-                    ' This reads the NumeroCheque field, which only CierraMesa sets in this class;
-                    ' other callers get 0.
+                    ' This reads the NumeroCheque field, the cheque ConfigureCrystalReports prints.
                     CadenaEval = CadenaEval.Replace(varsol, NumeroCheque)
                 End If
                 Try
@@ -2454,7 +2461,7 @@ Public Class Mesas
     Public Sub InsertaQRMercadoPago(ByRef EsteCheque As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal EstaMesa As Integer, ByVal ConImagenes As Boolean)
         ' Payment QR for parameter 400 = "S". The section starts hidden with an empty image. It is
         ' shown only when parameters 401 and 402 are set, the cheque is printed before payment
-        ' rather than exported, and the table has a Total, a NumCheque and a name.
+        ' rather than exported, and the table has a Total and a name and this close took a cheque number.
         Dim elds As New dsImageReport
         Dim imageRow As dsImageReport.ImageRow
         imageRow = elds.Image.NewImageRow
@@ -2494,7 +2501,7 @@ Public Class Mesas
                     ' Obtiene los datos del cheque desde la tabla de mesas
                     Dim elDataRow As DataRow = TaMesas.GetDataByUnaMesa(EstaMesa).Rows(0)
                     Total = elDataRow.Item("Total")
-                    NumeroDeCheque = elDataRow.Item("NumCheque")
+                    NumeroDeCheque = NumeroCheque
                     NombreDeMesa = elDataRow.Item("Mesa")
                 Catch Ex As Exception
                 End Try

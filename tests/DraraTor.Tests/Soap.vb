@@ -7,6 +7,8 @@ Public Module Soap
     Public Const Url As String = "http://127.0.0.1:8080/CyravanLocalWS.asmx"
     Public Const Ns As String = "webservices.cyravan.com.mx"
     Public ReadOnly W As XNamespace = Ns
+    ''' <summary>The repository's folder (the tests run from tests/DraraTor.Tests/bin/Debug/net48).</summary>
+    Public ReadOnly Raiz As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
     Public Const Conexion As String = "Data Source=127.0.0.1,1433;Initial Catalog=Cyravan;User ID=drarator;Password=drarator"
 
     ''' <summary>Posts the envelope for Metodo with the given parameters (name, value) and returns the XxxResult element.</summary>
