@@ -50,6 +50,10 @@ nohup dotnet "$RUN/SqlServer/SqlServer.dll" --puerto 1433 \
     --base "CyravanParametros=$RAIZ/src/App_Data/CyravanParametros.sql" >"$RUN/sqlserver.log" 2>&1 &
 echo $! > "$RUN/sqlserver.pid"
 espera_puerto 127.0.0.1 1433 120 "SQL Server stand-in"
+# The base URLs that are parameters (471 Zavia, 481 adomicil.io) point at the outside-services stand-in
+PGPASSWORD=drarator psql -h 127.0.0.1 -U drarator -d cyravan -qc \
+    "UPDATE parametros SET valor = 'http://127.0.0.1:8091/zavia/' WHERE idparametro = 471;
+     UPDATE parametros SET valor = 'http://127.0.0.1:8091/adomicilio' WHERE idparametro = 481;" >/dev/null
 
 # 5. Outside services stand-in (Zavia, adomicil.io, MercadoPago, version file)
 nohup dotnet "$RUN/ServiciosExternos/ServiciosExternos.dll" 8091 >"$RUN/servicios.log" 2>&1 &
