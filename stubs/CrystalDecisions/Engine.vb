@@ -1,5 +1,4 @@
 ' Stand-in for CrystalDecisions.CrystalReports.Engine (not the real library): the definition objects and collections the code reads and sets.
-Imports System.Collections.Generic
 Imports System.Collections.ObjectModel
 Imports CrystalDecisions.Shared
 

@@ -1,7 +1,5 @@
 ' Stand-in for the Crystal Reports ReportDocument/ReportClass (not the real library): the report file is an XML
 ' description that SaveAs writes and Load reads back; ExportToDisk and PrintToPrinter render it (Salida.vb).
-Imports System.Collections.Generic
-Imports System.Data
 Imports System.IO
 Imports System.Xml.Linq
 Imports CrystalDecisions.Shared

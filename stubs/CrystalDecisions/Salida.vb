@@ -1,8 +1,6 @@
 ' Stand-in renderer for the Crystal Reports runtime (not the real library): writes a report as HTML or as PDF
 ' (PDFsharp) with its name, text objects, parameter values and the rows of its data-source tables, and prints
 ' the PDF on a CUPS queue with lp.
-Imports System.Collections.Generic
-Imports System.Data
 Imports System.Diagnostics
 Imports System.Globalization
 Imports System.IO

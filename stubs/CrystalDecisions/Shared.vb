@@ -1,5 +1,4 @@
 ' Stand-in for CrystalDecisions.Shared (not the real library): the connection, parameter-value and export types the code uses.
-Imports System.Collections.Generic
 
 Namespace CrystalDecisions.Shared
 

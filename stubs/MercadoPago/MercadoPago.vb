@@ -1,7 +1,6 @@
 ' Stand-in for the MercadoPago SDK 1.x (NuGet mercadopago-sdk; not the real library): SDK.AccessToken,
 ' Resources.Payment.Search over HTTP (GET v1/payments/search) and Common.PaymentStatus. The base URL is the web
 ' app's appSettings key "MercadoPagoURL", https://api.mercadopago.com/ when it is absent.
-Imports System.Collections.Generic
 Imports System.IO
 Imports System.Net
 Imports System.Text

@@ -1,6 +1,5 @@
 ' Stand-in for SelectPdf.HtmlToImage (commercial, Windows-only; not the real library): ConvertHtmlString draws the
 ' text lines of the HTML, wrapped to the page width asked, black on white.
-Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Net
 Imports System.Text.RegularExpressions
