@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Starts DraraTor on this machine, everything on loopback: PostgreSQL, the SQL Server stand-in (1433),
-# the outside-services stand-in (8091), the mail stand-in (2525), CUPS with a PDF queue,
+# the outside-services stand-in (8091), the mail stand-in (2525), CUPS with a queue named Impresora,
 # fastcgi-mono-server4 (9000) and nginx, which serves src/ on http://127.0.0.1:8080/CyravanLocalWS.asmx.
 # Installs what a new machine lacks and builds first. Each pid goes in .run/*.pid; servicio/detiene.sh stops them.
 set -euo pipefail
@@ -65,7 +65,7 @@ nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mai
 echo $! > "$RUN/correo.pid"
 espera_puerto 127.0.0.1 2525 30 "mail stand-in"
 
-# 7. Printers: CUPS with the PDF queue
+# 7. Printers: CUPS with the Impresora queue
 "$RAIZ/stubs/impresoras/configura-cups.sh" "$RUN"
 
 # 8. The web service

@@ -1,4 +1,4 @@
-' Stand-in for the class Visual Studio generates from ComandaMaestra.rpt (that layout is not in the repository): the master kitchen ticket, the unsent lines of a table, pushed from CyravanDataSet.
+' Stand-in for the class Visual Studio generates from ComandaMaestra.rpt (that layout is not in the repository): the master kitchen ticket, the unsent lines of a table of one family (EstaFamilia) that go in the master comanda, pushed from CyravanDataSet.
 Imports CrystalDecisions.CrystalReports.Engine
 
 Public Class ComandaMaestra
@@ -7,7 +7,8 @@ Public Class ComandaMaestra
     Public Sub New()
         MyBase.New()
         AgregaTabla("Mesas", "CyravanDataSet", "Mesa")
-        AgregaTabla("Comandas", "CyravanDataSet", "Cantidad|productos.NomProducto|Modificadores|Tiempo|Persona", "QueHizo = 0")
+        AgregaTabla("Comandas", "CyravanDataSet", "Cantidad|productos.NomProducto|Modificadores|Tiempo|Persona",
+                    "QueHizo = 0 AND {productos.GrupoProductos.Familia} = '{?EstaFamilia}' AND {productos.GrupoProductos.IncluirEnComandaMaestra} = 'True'")
         AgregaTabla("Empleados", "CyravanDataSet", "")
         AgregaTabla("productos", "CyravanDataSet", "")
         AgregaTabla("GrupoProductos", "CyravanDataSet", "")

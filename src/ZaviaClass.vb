@@ -151,7 +151,7 @@ Public Class ZaviaClass
         ' A payment that does not match the table total is sent as one summary line for the check
         ' rather than itemized products.
         If EstePago <> ROrden.Total Then
-            Parametros &= "{""Code"": """ & ROrden.NumCheque & """, ""Concept"": ""AyB"", ""Description"": ""Pago parcial del cheque " & ROrden.NumCheque & """, ""UserCode"": """", ""PosReference"": """ & ROrden.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & ROrden.Total & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
+            Parametros &= "{""Code"": """ & ROrden.NumCheque & """, ""Concept"": ""AyB"", ""Description"": ""Pago parcial del cheque " & ROrden.NumCheque & """, ""UserCode"": """", ""PosReference"": """ & ROrden.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & EstePago & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
         Else
             Dim AProductos As New CyravanDataSetTableAdapters.ComandasTableAdapter
             Dim dtProductos As New CyravanDataSet.ComandasDataTable

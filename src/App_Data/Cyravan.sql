@@ -72,7 +72,7 @@ CREATE TABLE Productos (
     MaxMod int NULL,
     IEPS decimal(5,4) NULL,
     EsPaquete bit NULL,
-    ElMasCaro bit NULL,
+    ElMasCaro bit NOT NULL DEFAULT 0,
     SumaProductos bit NULL,
     PRIMARY KEY (IdProducto, CodigoProducto)
 )
@@ -85,11 +85,11 @@ CREATE TABLE GrupoProductos (
     Familia varchar(10) NOT NULL,
     ImpresoraComandas varchar(100) NULL,
     IdImpresora smallint NULL,
-    OrdenEnPantalla smallint NULL,
+    OrdenEnPantalla smallint NOT NULL DEFAULT 0,
     Inactivo bit NULL,
     HoraInicial datetime NULL,
     HoraFinal datetime NULL,
-    DiasActivos varchar(7) NULL,
+    DiasActivos varchar(7) NOT NULL DEFAULT '1111111',
     Color int NULL,
     IncluirEnComandaMaestra bit NULL,
     PRIMARY KEY (IdGrupo, CodigoGrupo)
@@ -227,7 +227,7 @@ GO
 CREATE TABLE Empleados (
     IdEmpleado int NOT NULL PRIMARY KEY,
     NumEmpleado int NOT NULL,
-    PassEncriptado varbinary(256) NULL,
+    PassEncriptado varbinary(256) NOT NULL,
     Nombre varchar(100) NOT NULL,
     Apellidos varchar(100) NOT NULL,
     IdPerfil int NOT NULL,

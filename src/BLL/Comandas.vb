@@ -1884,8 +1884,8 @@ Public Class Comandas
         ' table copies the original's header, with Personas 1 and a name made of the first 7
         ' characters of Mesa, a dot and the person as two digits. Example: Mesa "Terraza12" with
         ' person 3 gives "Terraza.03", and person 123 gives "Terraza.23". Moved rows become
-        ' Persona 1. The new table's Total, IVA and IEPS are summed from them, and the original's
-        ' Personas is recounted from the rows that remain.
+        ' Persona 1. The new table's Total, Descuento, IVA and IEPS are summed from them, its
+        ' IdDescuento is 0, and the original's Personas is recounted from the rows that remain.
         cmd1.CommandText = "DECLARE @NuevoId int; " & _
                             "IF ((SELECT COUNT(*) FROM Comandas WHERE IdMesa = " & EsteIdMesa & " AND Persona = " & CualPersona & ") > 0) BEGIN " & _
                             "INSERT Mesas(NumCheque, FechaDelDia, Mesa, FechaHora, Personas, IdEmpleado, " & vbCrLf & _
@@ -1899,6 +1899,7 @@ Public Class Comandas
                             "UPDATE Comandas SET IdMesa = @NuevoId, Persona = 1 WHERE IdMesa = " & EsteIdMesa & _
                             " AND Persona = " & CualPersona & "; " & _
                             "UPDATE Mesas SET Total = (SELECT SUM(Monto) FROM Comandas WHERE IdMesa = @NuevoId), " & _
+                            "Descuento = (SELECT SUM(Descuento) FROM Comandas WHERE IdMesa = @NuevoId), IdDescuento = 0, " & _
                             "IVA = (SELECT SUM(IVA) FROM Comandas WHERE IdMesa = @NuevoId), " & _
                             "IEPS = (SELECT SUM(IEPS) FROM Comandas WHERE IdMesa = @NuevoId) " & _
                             "WHERE IdMesa = @NuevoId; " & _

@@ -95,9 +95,8 @@ Public Class Grupos
                 While Dr.Read
                     Dim Grupos As New Grupos
                     With Grupos.Grupo
-                        ' Only HoraInicial, HoraFinal and Color are checked for NULL. A NULL in
-                        ' any other column throws and ends the loop, and the rows already added
-                        ' are kept.
+                        ' Only HoraInicial, HoraFinal and Color are checked for NULL; the schema
+                        ' keeps the other columns NOT NULL.
                         .IdGrupo = CType(Dr("IdGrupo"), Integer)
                         .CodigoGrupo = CType(Dr("CodigoGrupo"), String)
                         .NomGrupo = CType(Dr("NomGrupo"), String)

@@ -168,7 +168,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
     ''' Una tabla del reporte. Campos dice qué columnas se muestran ("tabla.Columna" toma la columna de
     ''' otra tabla del DataSet por la primera columna que comparten); Nothing muestra todas, y una lista
     ''' vacía ninguna (la tabla sólo sirve a otras). Filtro es una expresión de DataView en la que
-    ''' {?Parametro} se cambia por el primer valor del parámetro.
+    ''' {?Parametro} se cambia por el primer valor del parámetro y {tabla.Columna} por el de ese campo.
     ''' </summary>
     Public Class Table
         Implements IConNombre

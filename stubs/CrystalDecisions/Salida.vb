@@ -6,6 +6,7 @@ Imports System.Globalization
 Imports System.IO
 Imports System.Net
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports PdfSharp.Drawing
 Imports PdfSharp.Fonts
 Imports PdfSharp.Pdf
@@ -99,6 +100,19 @@ Namespace CrystalDecisions.CrystalReports.Engine
                 If p.CurrentValues.Count > 0 Then valor = Texto(CType(p.CurrentValues(0), ParameterDiscreteValue).Value)
                 expresion = expresion.Replace("{?" & p.Name & "}", valor.Replace("'", "''"))
             Next
+            ' {tabla.Columna} es, como en Campos, el valor (en texto) del renglón enlazado: se evalúa en una copia de la tabla
+            ' con una columna por referencia.
+            Dim enlaces As MatchCollection = Regex.Matches(expresion, "\{([^}]+)\}")
+            If enlaces.Count > 0 Then
+                dt = dt.Copy()
+                For i As Integer = 0 To enlaces.Count - 1
+                    dt.Columns.Add("Enlace" & i, GetType(String))
+                    For Each r As DataRow In dt.Rows
+                        r("Enlace" & i) = Texto(ValorDeCampo(rep.Datos, r, enlaces(i).Groups(1).Value))
+                    Next
+                    expresion = expresion.Replace(enlaces(i).Value, "Enlace" & i)
+                Next
+            End If
             Try
                 Return dt.Select(expresion)
             Catch ex As Exception
@@ -107,26 +121,32 @@ Namespace CrystalDecisions.CrystalReports.Engine
             End Try
         End Function
 
-        ''' <summary>"tabla.Columna" toma Columna del renglón de tabla que coincide en la primera columna que comparten.</summary>
+        ''' <summary>
+        ''' "tabla.Columna" toma Columna del renglón de tabla que coincide en la primera columna que comparten;
+        ''' "tabla.otra.Columna" sigue de tabla a otra de la misma manera.
+        ''' </summary>
         Private Shared Function ValorDeCampo(ByVal ds As DataSet, ByVal fila As DataRow, ByVal campo As String) As Object
-            Dim punto As Integer = campo.IndexOf("."c)
-            If punto < 0 Then
-                If fila.Table.Columns.Contains(campo) Then Return fila(campo)
-                Return DBNull.Value
-            End If
-            Dim otra As DataTable = If(ds.Tables.Contains(campo.Substring(0, punto)), ds.Tables(campo.Substring(0, punto)), Nothing)
-            Dim columna As String = campo.Substring(punto + 1)
-            If otra Is Nothing OrElse Not otra.Columns.Contains(columna) Then Return DBNull.Value
+            Dim partes As String() = campo.Split("."c)
+            For i As Integer = 0 To partes.Length - 2
+                If Not ds.Tables.Contains(partes(i)) Then Return DBNull.Value
+                fila = FilaEnlazada(ds.Tables(partes(i)), fila)
+                If fila Is Nothing Then Return DBNull.Value
+            Next
+            If fila.Table.Columns.Contains(partes(partes.Length - 1)) Then Return fila(partes(partes.Length - 1))
+            Return DBNull.Value
+        End Function
+
+        Private Shared Function FilaEnlazada(ByVal otra As DataTable, ByVal fila As DataRow) As DataRow
             For Each c As DataColumn In otra.Columns
                 If fila.Table.Columns.Contains(c.ColumnName) Then
                     Dim buscado As String = Texto(fila(c.ColumnName))
                     For Each r As DataRow In otra.Rows
-                        If Texto(r(c)) = buscado Then Return r(columna)
+                        If Texto(r(c)) = buscado Then Return r
                     Next
-                    Return DBNull.Value
+                    Return Nothing
                 End If
             Next
-            Return DBNull.Value
+            Return Nothing
         End Function
 
         Private Shared Function Texto(ByVal v As Object) As String

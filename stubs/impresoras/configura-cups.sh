@@ -1,6 +1,6 @@
 #!/bin/bash
 # Stand-in for the restaurant's printers (not real printers): Debian's CUPS with cups-pdf.
-# Starts cupsd when it is not running and makes a queue named PDF (the default destination)
+# Starts cupsd when it is not running and makes a queue named Impresora (the default destination)
 # whose jobs land as PDF files in /var/spool/cups-pdf/<user>/ (root's jobs: /var/spool/cups-pdf/root/).
 # Usage: configura-cups.sh [folder]: when it starts cupsd itself, it writes cupsd's pid to folder/cups.pid.
 # Idempotent; prints nothing but errors.
@@ -39,11 +39,11 @@ if ! lpstat -r 2>/dev/null | grep -q 'is running'; then
     exit 1
 fi
 
-if ! lpstat -v PDF >/dev/null 2>&1; then
+if ! lpstat -v Impresora >/dev/null 2>&1; then
     # lpadmin warns that printer drivers are deprecated; only a failure is shown.
-    if ! salida=$(lpadmin -p PDF -E -v cups-pdf:/ -m "$PPD" 2>&1); then
+    if ! salida=$(lpadmin -p Impresora -E -v cups-pdf:/ -m "$PPD" 2>&1); then
         echo "configura-cups: lpadmin: $salida" >&2
         exit 1
     fi
 fi
-cupsenable PDF && cupsaccept PDF && lpadmin -d PDF || exit 1
+cupsenable Impresora && cupsaccept Impresora && lpadmin -d Impresora || exit 1

@@ -4,8 +4,6 @@ Imports System.Globalization
 ''' modifiers, payment methods, discounts, customers), and the rules the product lists rest on.</summary>
 Public Class CatalogosTests
 
-    ' The pass-phrase BLL/Empleados.vb holds; an installation encrypts its passwords with it.
-    Const FraseEmpleados As String = "<EMPLOYEE_PASSPHRASE>"
     Shared ReadOnly Sufijo As String = Guid.NewGuid().ToString("N").Substring(0, 8)
 
     ''' <summary>Next free id of a column in this class's range (31000-31999).</summary>
@@ -39,7 +37,7 @@ Public Class CatalogosTests
     End Function
 
     Private Function Producto(IdGrupo As Integer, CodigoGrupo As String, Nombre As String, Precio As Decimal, CodigoSubGrupo As String, Optional EsPaquete As Boolean = False) As Integer
-        Return CInt(Sql("INSERT Productos(CodigoProducto, NomProducto, Precio, Iva, IdGrupo, OrdenEnPantalla, Inactivo, CodigoGrupo, CodigoSubGrupo, EsPaquete, ElMasCaro) VALUES(@p0, @p1, @p2, 0.16, @p3, 1, 0, @p4, @p5, @p6, 0); SELECT SCOPE_IDENTITY()",
+        Return CInt(Sql("INSERT Productos(CodigoProducto, NomProducto, Precio, Iva, IdGrupo, OrdenEnPantalla, Inactivo, CodigoGrupo, CodigoSubGrupo, EsPaquete) VALUES(@p0, @p1, @p2, 0.16, @p3, 1, 0, @p4, @p5, @p6); SELECT SCOPE_IDENTITY()",
                         "C" & Nombre & Sufijo, Nombre & " " & Sufijo, Precio, IdGrupo, CodigoGrupo, CodigoSubGrupo, EsPaquete))
     End Function
 
@@ -99,16 +97,17 @@ Public Class CatalogosTests
 
     <Fact>
     Public Sub Personal_EmpleadosActivosConSuClaveYPermisosDeSuPerfil()
-        ' As in an installation every employee has a password: the list stops at one that doesn't decrypt.
-        Sql("UPDATE Empleados SET PassEncriptado = EncryptByPassPhrase(@p0, CONVERT(varchar(50), '0000')) WHERE PassEncriptado IS NULL", FraseEmpleados)
         Dim IdPerfil = SiguienteId("PermisosPorPerfil", "IdPerfil")
         Sql("INSERT PermisosPorPerfil(IdPerfil, IdFuncion, Permitido) VALUES(@p0, 7, 1); INSERT PermisosPorPerfil(IdPerfil, IdFuncion, Permitido) VALUES(@p0, 8, 0)", IdPerfil)
         Dim IdActivo = SiguienteId("Empleados", "IdEmpleado")
         Dim Alta = "INSERT Empleados(IdEmpleado, NumEmpleado, PassEncriptado, Nombre, Apellidos, IdPerfil, Inactivo) VALUES(@p0, @p1, EncryptByPassPhrase(@p2, CONVERT(varchar(50), @p3)), @p4, 'Catalogos', @p5, @p6)"
         Sql(Alta, IdActivo, 4711, FraseEmpleados, "Clave" & Sufijo, "Activo", IdPerfil, False)
         Sql(Alta, IdActivo + 1, 4712, FraseEmpleados, "Otra" & Sufijo, "Baja", IdPerfil, True)
+        ' An employee without a password is refused, so none can cut the list short.
+        Assert.ThrowsAny(Of Exception)(Sub() Sql("INSERT Empleados(IdEmpleado, NumEmpleado, Nombre, Apellidos, IdPerfil) VALUES(@p0, 4713, 'SinClave', 'Catalogos', @p1)", IdActivo + 2, IdPerfil))
 
         Dim Empleados = Lista(Llama("TraeEmpleados"), "Empleado")
+        Assert.Equal(CInt(Sql("SELECT COUNT(*) FROM Empleados WHERE Inactivo IS NULL OR Inactivo = 0")), Empleados.Count)
         Dim Activo = Busca(Empleados, "IdEmpleado", IdActivo)
         Assert.NotNull(Activo)
         Assert.Equal("Clave" & Sufijo, V(Activo, "Password"))
@@ -125,12 +124,16 @@ Public Class CatalogosTests
 
     <Fact>
     Public Sub Menu_GruposProductosDeUnSubGrupoYDeUnPaquete()
-        ' Groups other tests left without screen order or days would stop the read of the groups.
-        Sql("UPDATE GrupoProductos SET OrdenEnPantalla = 0 WHERE OrdenEnPantalla IS NULL; UPDATE GrupoProductos SET DiasActivos = '0000000' WHERE DiasActivos IS NULL")
         Dim m = MenuDePrueba()
         Dim IdInactivo = Grupo("X" & Sufijo, "A", True)
+        ' A group with only the columns the schema requires: first on the screen, every day.
+        Dim IdMinimo = CInt(Sql("INSERT GrupoProductos(CodigoGrupo, NomGrupo, Familia) VALUES(@p0, @p0, 'A'); SELECT SCOPE_IDENTITY()", "M" & Sufijo))
 
         Dim Grupos = Lista(Llama("TraeGrupos", "EstaFamilia", "A"), "Grupo")
+        Assert.Equal(CInt(Sql("SELECT COUNT(*) FROM GrupoProductos WHERE Inactivo IS NULL OR Inactivo = 0")), Grupos.Count)
+        Dim Minimo = Busca(Grupos, "IdGrupo", IdMinimo)
+        Assert.Equal("0", V(Minimo, "OrdenEnPantalla"))
+        Assert.Equal("1111111", V(Minimo, "DiasActivos"))
         Dim Mio = Busca(Grupos, "IdGrupo", m.IdGrupo)
         Assert.Equal("Grupo G" & Sufijo, V(Mio, "NomGrupo"))
         Assert.Equal("A", V(Mio, "Familia"))
@@ -165,6 +168,8 @@ Public Class CatalogosTests
         Dim Productos = Lista(Llama("TraeProductos", "CodigoSubGrupo", ""), "EsteProducto")
         Assert.Equal("50", V(Busca(Productos, "IdProducto", m.IdSuelto, "P"), "Precio"))
         Dim Sub1 = Busca(Productos, "IdProducto", m.IdSubGrupo, "S")
+        ' One row for the subgroup, though it holds a package and a plain product.
+        Assert.Single(Productos.Where(Function(p) V(p, "Tipo") = "S" AndAlso V(p, "IdProducto") = CStr(m.IdSubGrupo)))
         Assert.Equal("Sub " & m.IdSubGrupo & Sufijo, V(Sub1, "NomProducto"))
         Assert.Equal("0", V(Sub1, "Precio"))
         Assert.Null(Busca(Productos, "IdProducto", m.IdRefresco, "P"))

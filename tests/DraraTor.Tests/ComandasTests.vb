@@ -10,7 +10,7 @@ Public Class ComandasTests
         Dim Id = Soap.Sql("SELECT IdEmpleado FROM Empleados WHERE Nombre = 'Pruebas' AND Apellidos = 'Comandas'")
         If Id Is Nothing Then
             Id = CInt(Soap.Sql("SELECT COALESCE(MAX(IdEmpleado), 0) + 1 FROM Empleados"))
-            Soap.Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, Nombre, Apellidos, IdPerfil) VALUES(@p0, @p0, 'Pruebas', 'Comandas', 1)", Id)
+            Soap.Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, PassEncriptado, Nombre, Apellidos, IdPerfil) VALUES(@p0, @p0, EncryptByPassPhrase(@p1, CONVERT(varchar(50), '0000')), 'Pruebas', 'Comandas', 1)", Id, FraseEmpleados)
         End If
         IdEmpleado = CInt(Id)
         Return IdEmpleado
@@ -244,14 +244,22 @@ Public Class ComandasTests
         Mete(IdMesa, P, 1, 116, Persona:=1)
         Mete(IdMesa, P, 2, 232, Persona:=2)
         Mete(IdMesa, P100, 1, 100, Persona:=3)
-
-        Dim r = Soap.Llama("SeparaCuentas", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "IdEmpleado", Empleado(), "CualPersona", 0)
+        ' A discount of 20 on the whole table, and one of 5 on the line of person 3.
+        Dim r = Soap.Llama("MeteDescuento", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "IdDescuento", Descuento(1, 20D), "Tipo", 1,
+                           "Descuento", 20.0, "IdMotivo", Motivo(), "IdEmpleado", Empleado())
         Assert.Equal("", Texto(r, "MensajeError"))
-        For Each Caso In {(".02", 232D, 32D), (".03", 100D, 13.79D)}
-            Dim Nueva = Soap.Filas("SELECT IdMesa, Total, IVA, StatusMesa FROM Mesas WHERE Mesa = @p0", Nombre & Caso.Item1)
+        Soap.Sql("UPDATE Comandas SET Descuento = 5 WHERE IdMesa = @p0 AND Persona = 3", IdMesa)
+
+        r = Soap.Llama("SeparaCuentas", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "IdEmpleado", Empleado(), "CualPersona", 0)
+        Assert.Equal("", Texto(r, "MensajeError"))
+        For Each Caso In {(".02", 232D, 32D, 0D), (".03", 100D, 13.79D, 5D)}
+            Dim Nueva = Soap.Filas("SELECT IdMesa, Total, IVA, StatusMesa, Descuento, IdDescuento FROM Mesas WHERE Mesa = @p0", Nombre & Caso.Item1)
             Assert.Equal(1, Nueva.Rows.Count)
             Assert.Equal(Caso.Item2, CDec(Nueva.Rows(0)("Total")))
             Assert.Equal(Caso.Item3, CDec(Nueva.Rows(0)("IVA")))
+            ' Its discount is its lines'.
+            Assert.Equal(Caso.Item4, CDec(Nueva.Rows(0)("Descuento")))
+            Assert.Equal(0, CInt(Nueva.Rows(0)("IdDescuento")))
             Assert.Equal(0, CInt(Nueva.Rows(0)("StatusMesa")))
             Assert.Equal(1, CInt(Soap.Sql("SELECT MIN(Persona) FROM Comandas WHERE IdMesa = @p0", Nueva.Rows(0)("IdMesa"))))
         Next

@@ -8,13 +8,13 @@ Public Class EstacionesTests
 
     Private Function CajaDePrueba() As Integer
         Dim IdCaja = SiguienteId("Cajas", "IdCaja")
-        Sql("INSERT INTO Cajas(IdCaja, Descripcion, IdPrecioEspecial, ImpresoraCheques) VALUES(@p0, @p1, 0, 'PDF')", IdCaja, "Caja prueba " & IdCaja)
+        Sql("INSERT INTO Cajas(IdCaja, Descripcion, IdPrecioEspecial, ImpresoraCheques) VALUES(@p0, @p1, 0, 'Impresora')", IdCaja, "Caja prueba " & IdCaja)
         Return IdCaja
     End Function
 
     Private Function EstacionDePrueba(IdCaja As Integer, ParamArray Mesas() As String) As Integer
         Dim IdEstacion = CInt(Sql("SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones"))
-        Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, @p1, @p2, 'PDF')", IdEstacion, "Estación " & IdEstacion, IdCaja)
+        Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, @p1, @p2, 'Impresora')", IdEstacion, "Estación " & IdEstacion, IdCaja)
         For Each Mesa In Mesas
             Sql("INSERT INTO EstacionesMesas(IdEstacion, Mesa) VALUES(@p0, @p1)", IdEstacion, Mesa)
         Next
@@ -26,9 +26,9 @@ Public Class EstacionesTests
     End Function
 
     <Fact>
-    Public Sub Impresoras_ListaLaColaPDF()
+    Public Sub Impresoras_ListaLaColaImpresora()
         Dim r = Llama("Impresoras")
-        Assert.Contains("PDF", r.Elements(W + "string").Select(Function(e) e.Value))
+        Assert.Contains("Impresora", r.Elements(W + "string").Select(Function(e) e.Value))
     End Sub
 
     <Fact>
@@ -42,7 +42,7 @@ Public Class EstacionesTests
         Assert.Equal(CInt(Sql("SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones")), Siguiente)
 
         ' Alta: the station takes the next number and gets a copy of the register's printers.
-        Dim r = Llama("ActualizaEstacion", "esAlta", 1, "esBaja", 0, "idEstacion", 0, "descripcion", "Terraza", "idCaja", IdCaja, "impresoraCheques", "PDF")
+        Dim r = Llama("ActualizaEstacion", "esAlta", 1, "esBaja", 0, "idEstacion", 0, "descripcion", "Terraza", "idCaja", IdCaja, "impresoraCheques", "Impresora")
         Assert.Equal("", r.Element(W + "MensajeError").Value)
         Dim IdEstacion = CInt(r.Element(W + "IdEstacion").Value)
         Assert.Equal(Siguiente, IdEstacion)
@@ -87,7 +87,7 @@ Public Class EstacionesTests
         Dim e = Estaciones.Single(Function(x) CInt(x.Element(W + "IdEstacion").Value) = IdEstacion)
         Assert.Equal("Estación " & IdEstacion, e.Element(W + "Descripcion").Value)
         Assert.Equal(IdCaja, CInt(e.Element(W + "IdCaja").Value))
-        Assert.Equal("PDF", e.Element(W + "ImpresoraCheques").Value)
+        Assert.Equal("Impresora", e.Element(W + "ImpresoraCheques").Value)
         Assert.Equal(Mesa & "A|" & Mesa & "B|", e.Element(W + "Mesas").Value)
         Assert.Equal(IdsMesa.Rows(0)(0) & "|" & IdsMesa.Rows(1)(0) & "|", e.Element(W + "IdEstacionMesa").Value)
         Dim Vacia = Estaciones.Single(Function(x) CInt(x.Element(W + "IdEstacion").Value) = SinMesas)
@@ -121,7 +121,7 @@ Public Class EstacionesTests
         Dim IdEstacion = EstacionDePrueba(CajaDePrueba())
         Dim IdImpresora = SiguienteId("ImpresorasPorEstacion", "IdImpresora")
 
-        Assert.Equal("", Llama("ActualizaLaImpresoraDeUnaEstacion", "IdImpresora", IdImpresora, "IdEstacion", IdEstacion, "NombreImpresora", "PDF", "ImprimeComandaMaestra", "A", "Copias", 1).Value)
+        Assert.Equal("", Llama("ActualizaLaImpresoraDeUnaEstacion", "IdImpresora", IdImpresora, "IdEstacion", IdEstacion, "NombreImpresora", "Impresora", "ImprimeComandaMaestra", "A", "Copias", 1).Value)
         Assert.Equal("", Llama("ActualizaLaImpresoraDeUnaEstacion", "IdImpresora", IdImpresora, "IdEstacion", IdEstacion, "NombreImpresora", "Cocina", "ImprimeComandaMaestra", "AB", "Copias", 3).Value)
         Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM ImpresorasPorEstacion WHERE IdEstacion = @p0", IdEstacion)))
 
@@ -140,7 +140,7 @@ Public Class EstacionesTests
         Dim Mesa = Nombre("L")
         Dim IdEstacion = EstacionDePrueba(IdCaja, Mesa)
         Dim IdEmpleado = SiguienteId("Empleados", "IdEmpleado")
-        Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, Nombre, Apellidos, IdPerfil, Inactivo) VALUES(@p0, @p0, 'Mesero', 'Estaciones', 1, 0)", IdEmpleado)
+        Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, PassEncriptado, Nombre, Apellidos, IdPerfil, Inactivo) VALUES(@p0, @p0, EncryptByPassPhrase(@p1, CONVERT(varchar(50), '0000')), 'Mesero', 'Estaciones', 1, 0)", IdEmpleado, FraseEmpleados)
         Dim Alta = "INSERT INTO Mesas(NumCheque, FechaDelDia, Mesa, FechaHora, Personas, IdEmpleado, Total, Descuento, IVA, Propina, StatusMesa, NumFactura, VieneDel, IdCaja, IdCajero, IdDescuento, IdCliente, CambioAMesa, QuienAutoriza, IdPrecioEspecial) " &
                    "VALUES(0, GETDATE(), @p0, GETDATE(), 2, @p1, 0, 0, 0, 0, 0, 0, 0, 1, @p1, 0, 0, '', 0, 0); SELECT SCOPE_IDENTITY()"
         Dim IdMesa = CInt(Sql(Alta, Mesa, IdEmpleado))

@@ -7,18 +7,33 @@ Public Class ImpresionTests
     <Fact>
     Public Sub ImprimeComanda_ImprimeEnLaEstacionYMarcaEnviadas()
         Dim Mesa As New MesaDePrueba(0)
+        ' A drink on the same table too, and the station's printer takes the master comandas of both families.
+        Dim Bebida = "Bebida " & Mesa.Nombre
+        Dim IdGrupo = CInt(Soap.Sql("INSERT GrupoProductos(CodigoGrupo, NomGrupo, Familia, IncluirEnComandaMaestra) VALUES(@p0, @p0, 'B', 1); SELECT SCOPE_IDENTITY()", "B" & Mesa.Nombre))
+        Dim IdBebida = CInt(Soap.Sql("INSERT Productos(CodigoProducto, NomProducto, Precio, Iva, IdGrupo) VALUES(@p0, @p1, 30, 0.16, @p2); SELECT SCOPE_IDENTITY()", "B" & Mesa.Nombre, Bebida, IdGrupo))
+        Soap.Sql("INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, Precio, Descuento, Monto, IVA, IdEmpleado, QueHizo, AQueHora, Modificadores, Tiempo, Persona, CodigosModificadores) " &
+                 "VALUES(@p0, 1, @p1, 1, 30, 0, 30, 4.14, @p2, 0, GETDATE(), '', 1, 1, '')", Mesa.IdMesa, IdBebida, MesaDePrueba.IdEmpleado)
+        Soap.Sql("UPDATE ImpresorasPorEstacion SET ImprimeComandaMaestra = 'AB' WHERE IdEstacion = @p0", Mesa.IdEstacion)
         Dim Desde = DateTime.UtcNow.AddSeconds(-2)
-        Dim Anterior = MesaDePrueba.CambiaParametro(48, "1")
+        Dim Anterior = MesaDePrueba.CambiaParametro(48, "1"), AnteriorB = MesaDePrueba.CambiaParametro(49, "1")
         Try
             Dim r = Soap.Llama("ImprimeComanda", "IdMesa", Mesa.IdMesa, "NumeroDeCheque", 0)
 
             Assert.Equal("", r.Element(W + "MensajeError").Value)
             Assert.Equal(0, CInt(Soap.Sql("SELECT COUNT(*) FROM Comandas WHERE IdMesa = @p0 AND (QueHizo <> 6 OR Enviada IS NULL)", Mesa.IdMesa)))
-            ' The station's printer (2 copies) gets the comanda of the lines and the master comanda for food.
+            ' The station's printer (2 copies) gets the comanda of the lines and the master comandas.
             Assert.True(MesaDePrueba.Impresos("FormatoComanda", Desde, 2) >= 2)
-            Assert.True(MesaDePrueba.Impresos("ComandaMaestra", Desde, 2) >= 2)
+            Assert.True(MesaDePrueba.Impresos("ComandaMaestra", Desde, 4) >= 4)
+            ' Each master comanda lists only the lines of its family.
+            Dim Maestras = MesaDePrueba.TextosImpresos(Desde).Where(Function(t) t.Contains("COMANDA MAESTRA") AndAlso t.Contains(Mesa.Nombre)).ToList()
+            Dim Alimentos = Maestras.Where(Function(t) t.Contains("ALIMENTOS")).ToList(), Bebidas = Maestras.Where(Function(t) t.Contains("BEBIDAS")).ToList()
+            Assert.Equal(2, Alimentos.Count)
+            Assert.Equal(2, Bebidas.Count)
+            Assert.All(Alimentos, Sub(t) Assert.True(t.Contains(Mesa.Producto) AndAlso Not t.Contains(Bebida)))
+            Assert.All(Bebidas, Sub(t) Assert.True(t.Contains(Bebida) AndAlso Not t.Contains(Mesa.Producto)))
         Finally
             MesaDePrueba.CambiaParametro(48, Anterior)
+            MesaDePrueba.CambiaParametro(49, AnteriorB)
         End Try
     End Sub
 
@@ -61,7 +76,7 @@ Public Class ImpresionTests
 End Class
 
 ''' <summary>
-''' A table of its own for one test: a station (with its register) whose printers are the CUPS queue PDF, a food
+''' A table of its own for one test: a station (with its register) whose printers are the CUPS queue that Impresoras lists, a food
 ''' group and product sent to that printer (2 copies), a payment form, and the table with one line (2 × 125.00 = 250.00); a closed
 ''' table (Status 1) gets its own number as its cheque.
 ''' </summary>
@@ -69,6 +84,8 @@ Friend Class MesaDePrueba
     Public Const IdEmpleado As Integer = 9301
     Public ReadOnly IdMesa, IdEstacion, IdFPago, NumCheque As Integer
     Public ReadOnly Nombre, Producto As String
+    ''' <summary>The printer a station chooses: the first CUPS queue that Impresoras lists.</summary>
+    Public Shared ReadOnly Cola As String = Soap.Llama("Impresoras").Elements(W + "string").First().Value
 
     Private Shared ReadOnly Azar As New Random()
 
@@ -82,14 +99,13 @@ Friend Class MesaDePrueba
         Nombre = "PZ" & n
         Producto = "Platillo " & Nombre
         If CInt(Soap.Sql("SELECT COUNT(*) FROM Empleados WHERE IdEmpleado = @p0", IdEmpleado)) = 0 Then
-            Soap.Sql("INSERT Empleados(IdEmpleado, NumEmpleado, Nombre, Apellidos, IdPerfil) VALUES(@p0, @p0, 'Prueba', 'Cheques', 1)", IdEmpleado)
+            Soap.Sql("INSERT Empleados(IdEmpleado, NumEmpleado, PassEncriptado, Nombre, Apellidos, IdPerfil) VALUES(@p0, @p0, EncryptByPassPhrase(@p1, CONVERT(varchar(50), '0000')), 'Prueba', 'Cheques', 1)", IdEmpleado, FraseEmpleados)
         End If
-        ' The cheque printer is named "pdf": CUPS queue names ignore case, and a printer named "PDF" is taken for an export.
-        Soap.Sql("INSERT Cajas(IdCaja, Descripcion, ImpresoraCheques) VALUES(@p0, @p1, 'pdf')", n, "Caja " & Nombre)
-        Soap.Sql("INSERT Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, @p1, @p0, 'pdf')", n, Nombre)
+        Soap.Sql("INSERT Cajas(IdCaja, Descripcion, ImpresoraCheques) VALUES(@p0, @p1, @p2)", n, "Caja " & Nombre, Cola)
+        Soap.Sql("INSERT Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, @p1, @p0, @p2)", n, Nombre, Cola)
         Soap.Sql("INSERT EstacionesMesas(IdEstacion, Mesa) VALUES(@p0, @p1)", n, Nombre)
         Soap.Sql("INSERT Impresoras(IdImpresora) VALUES(@p0)", n)
-        Soap.Sql("INSERT ImpresorasPorEstacion(IdImpresora, IdEstacion, NombreEnEstacion, ImprimeComandaMaestra, Copias) VALUES(@p0, @p0, 'PDF', 'A', 2)", n)
+        Soap.Sql("INSERT ImpresorasPorEstacion(IdImpresora, IdEstacion, NombreEnEstacion, ImprimeComandaMaestra, Copias) VALUES(@p0, @p0, @p1, 'A', 2)", n, Cola)
         Dim IdGrupo = CInt(Soap.Sql("INSERT GrupoProductos(CodigoGrupo, NomGrupo, Familia, IncluirEnComandaMaestra) VALUES(@p0, @p0, 'A', 1); SELECT SCOPE_IDENTITY()", Nombre))
         Dim IdProducto = CInt(Soap.Sql("INSERT Productos(CodigoProducto, NomProducto, Precio, Iva, IdGrupo) VALUES(@p0, @p1, 125, 0.16, @p2); SELECT SCOPE_IDENTITY()", Nombre, Producto, IdGrupo))
         Soap.Sql("INSERT ImpresorasPorGrupoProducto(IdImpresora, IdGrupo) VALUES(@p0, @p1)", n, IdGrupo)
@@ -123,6 +139,11 @@ Friend Class MesaDePrueba
             Thread.Sleep(500)
         Next
         Return Hay
+    End Function
+
+    ''' <summary>The text of the documents of the jobs CUPS received since Desde: it keeps each one, as sent, in its spool folder.</summary>
+    Public Shared Function TextosImpresos(Desde As DateTime) As List(Of String)
+        Return Directory.GetFiles("/var/spool/cups", "d*").Where(Function(f) File.GetLastWriteTimeUtc(f) >= Desde).Select(Function(f) TextoDePdf(File.ReadAllBytes(f))).ToList()
     End Function
 
     Public Shared Function TextoDePdf(Pdf As Byte()) As String

@@ -8,7 +8,7 @@ Public Class MesasTests
 
     Private Function Mesero(Nombre As String) As Integer
         Dim IdEmpleado = SiguienteId("Empleados", "IdEmpleado")
-        Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, Nombre, Apellidos, IdPerfil, Inactivo) VALUES(@p0, @p0, @p1, 'Prueba', 1, 0)", IdEmpleado, Nombre)
+        Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, PassEncriptado, Nombre, Apellidos, IdPerfil, Inactivo) VALUES(@p0, @p0, EncryptByPassPhrase(@p2, CONVERT(varchar(50), '0000')), @p1, 'Prueba', 1, 0)", IdEmpleado, Nombre, FraseEmpleados)
         Return IdEmpleado
     End Function
 
@@ -114,7 +114,7 @@ Public Class MesasTests
         Dim IdEmpleado = Mesero("Eva")
         Dim Mesa = Nombre("N")
         Dim IdEstacion = CInt(Sql("SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones"))
-        Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, 'Salón', 1, 'PDF')", IdEstacion)
+        Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, 'Salón', 1, 'Impresora')", IdEstacion)
         Sql("INSERT INTO EstacionesMesas(IdEstacion, Mesa) VALUES(@p0, @p1)", IdEstacion, Mesa)
         Dim IdCaja = CInt(Llama("CajaAutorizada").Element(W + "IdCaja").Value)
         Assert.NotEqual(0, IdCaja)
@@ -208,7 +208,7 @@ Public Class MesasTests
     Public Sub EliminaMesa_CancelaLaMesaYCopiaSusLineas()
         Dim IdEmpleado = Mesero("Juan")
         Dim IdCaja = SiguienteId("Cajas", "IdCaja")
-        Sql("INSERT INTO Cajas(IdCaja, Descripcion, IdPrecioEspecial, ImpresoraCheques) VALUES(@p0, @p1, 0, 'PDF')", IdCaja, "Caja " & IdCaja)
+        Sql("INSERT INTO Cajas(IdCaja, Descripcion, IdPrecioEspecial, ImpresoraCheques) VALUES(@p0, @p1, 0, 'Impresora')", IdCaja, "Caja " & IdCaja)
         Dim IdMotivo = SiguienteId("Motivos", "IdMotivo")
         Sql("INSERT INTO Motivos(IdMotivo, Motivo) VALUES(@p0, 'Cliente se fue')", IdMotivo)
         Dim IdProducto = ProductoDePrueba()

@@ -24,7 +24,7 @@ Public Class ServiciosExternosTests
     Public Sub New()
         Externo("/pruebas/reinicia", "{}")
         If CInt(Sql("SELECT COUNT(*) FROM Empleados WHERE IdEmpleado = @p0", Mesero)) = 0 Then
-            Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, Nombre, Apellidos, IdPerfil) VALUES(@p0, @p0, 'Mesero', 'Servicios Externos', 1)", Mesero)
+            Sql("INSERT INTO Empleados(IdEmpleado, NumEmpleado, PassEncriptado, Nombre, Apellidos, IdPerfil) VALUES(@p0, @p0, EncryptByPassPhrase(@p1, CONVERT(varchar(50), '0000')), 'Mesero', 'Servicios Externos', 1)", Mesero, FraseEmpleados)
         End If
         Sql("UPDATE Mesas SET StatusMesa = 4 WHERE IdEmpleado = @p0 AND StatusMesa IN (0,1)", Mesero)
     End Sub
@@ -192,6 +192,13 @@ Public Class ServiciosExternosTests
             Assert.StartsWith("Error", r.Value)
             Assert.Contains("F99999", r.Value)
             Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM Pagos WHERE IdMesa = @p0", IdMesa)))
+
+            ' A partial payment goes as one line for the check, for the amount paid.
+            r = Llama("ZaviaCargoHabitacion", "FolioZavia", Folio, "IdMesa", MesaCerrada(250), "EstePago", 100.0, "EstaPropina", 0.0, "EsRefund", False)
+            Assert.Equal("Cargo a la habitación exitoso !!!", r.Value)
+            Dim Parcial = Externo("/pruebas/zavia/folio?FolioID=" & Folio).Element("Cargos").Elements("item").Last().Element("Charges").Element("Products").Elements("item").Single()
+            Assert.Equal("Pago parcial del cheque 900", Parcial.Element("Description").Value)
+            Assert.Equal(100D, Numero(Parcial.Element("Amount")))
         Finally
             RestauraParametros(Antes)
             Sql("DELETE FROM FPagos WHERE CodFPago = 'PRZAVIA'")
@@ -337,8 +344,7 @@ Public Class ServiciosExternosTests
         Dim Mesa = "QR" & Unico()
         FormaDePago("PRQR")
         Dim IdEstacion = CInt(Sql("SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones"))
-        ' The CUPS queue PDF, named "pdf": the name "PDF" itself makes the program export instead of print.
-        Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, 'Pruebas QR', 1, 'pdf')", IdEstacion)
+        Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, 'Pruebas QR', 1, @p1)", IdEstacion, MesaDePrueba.Cola)
         Sql("INSERT INTO EstacionesMesas(IdEstacion, Mesa) VALUES(@p0, @p1)", IdEstacion, Mesa)
         ' The store and the table's point of sale exist at MercadoPago, as the installation sets them up.
         Dim IdSucursal = Externo("/mercadopago/users/" & Colector & "/stores?access_token=" & Token, "{""name"":""" & Sucursal & """}").Element("id").Value

@@ -10,6 +10,8 @@ Public Module Soap
     ''' <summary>The repository's folder (the tests run from tests/DraraTor.Tests/bin/Debug/net48).</summary>
     Public ReadOnly Raiz As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
     Public Const Conexion As String = "Data Source=127.0.0.1,1433;Initial Catalog=Cyravan;User ID=drarator;Password=drarator"
+    ''' <summary>The pass-phrase BLL/Empleados.vb holds; an installation encrypts its employees' passwords with it.</summary>
+    Public Const FraseEmpleados As String = "<EMPLOYEE_PASSPHRASE>"
 
     ''' <summary>Posts the envelope for Metodo with the given parameters (name, value) and returns the XxxResult element.</summary>
     Public Function Llama(Metodo As String, ParamArray Parametros() As Object) As XElement
