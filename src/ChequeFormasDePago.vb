@@ -8,7 +8,6 @@ Public Class ChequeFormasDePago
         MyBase.New()
         AgregaTabla("Mesas", "CyravanDataSet", "Mesa|NumCheque|Total|Propina")
         AgregaTabla("Pagos", "CyravanDataSet", "FPagos.NombreFPago|Monto|Propina|NumeroTarjeta|Aprobacion")
-        AgregaTabla("FPagos", "CyravanDataSet", "")
 
         AgregaParametro("EstaMesa")
     End Sub

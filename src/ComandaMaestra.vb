@@ -9,9 +9,6 @@ Public Class ComandaMaestra
         AgregaTabla("Mesas", "CyravanDataSet", "Mesa")
         AgregaTabla("Comandas", "CyravanDataSet", "Cantidad|productos.NomProducto|Modificadores|Tiempo|Persona",
                     "QueHizo = 0 AND {productos.GrupoProductos.Familia} = '{?EstaFamilia}' AND {productos.GrupoProductos.IncluirEnComandaMaestra} = 'True'")
-        AgregaTabla("Empleados", "CyravanDataSet", "")
-        AgregaTabla("productos", "CyravanDataSet", "")
-        AgregaTabla("GrupoProductos", "CyravanDataSet", "")
 
         AgregaParametro("EsteIdMesa")
         AgregaParametro("NomResto")

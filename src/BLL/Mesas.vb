@@ -2629,7 +2629,7 @@ Public Class Mesas
 
     ''' <summary>
     ''' QR for parameter 490 = "S", shown only on cheques printed before payment. It checks the
-    ''' NumeroCheque field, so only a cheque closed by this same instance gets the code.
+    ''' NumeroCheque field, the cheque ConfigureCrystalReports prints.
     ''' </summary>
     Public Sub InsertaQROlaPago(ByRef EsteCheque As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal EstaMesa As Integer, ByVal ConImagenes As Boolean, Optional ByVal EsAbreCierra As Boolean = False)
         Dim elds As New dsImageReport

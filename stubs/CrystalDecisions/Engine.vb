@@ -84,12 +84,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
             End Get
         End Property
 
-        Public ReadOnly Property FormulaName As String
-            Get
-                Return "{@" & _nombre & "}"
-            End Get
-        End Property
-
         Public Property Text As String
     End Class
 
@@ -166,8 +160,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
 
     ''' <summary>
     ''' Una tabla del reporte. Campos dice qué columnas se muestran ("tabla.Columna" toma la columna de
-    ''' otra tabla del DataSet por la primera columna que comparten); Nothing muestra todas, y una lista
-    ''' vacía ninguna (la tabla sólo sirve a otras). Filtro es una expresión de DataView en la que
+    ''' otra tabla del DataSet por la primera columna que comparten); Nothing muestra todas. Filtro es una expresión de DataView en la que
     ''' {?Parametro} se cambia por el primer valor del parámetro y {tabla.Columna} por el de ese campo.
     ''' </summary>
     Public Class Table
@@ -200,7 +193,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
             _logon = New TableLogOnInfo
             _logon.TableName = _nombre
             _logon.ConnectionInfo.ServerName = info.ConnectionInfo.ServerName
-            _logon.ConnectionInfo.DatabaseName = info.ConnectionInfo.DatabaseName
             _logon.ConnectionInfo.IntegratedSecurity = info.ConnectionInfo.IntegratedSecurity
         End Sub
 

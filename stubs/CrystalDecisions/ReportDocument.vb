@@ -1,7 +1,6 @@
 ' Stand-in for the Crystal Reports ReportDocument/ReportClass (not the real library): the report file is an XML
 ' description that SaveAs writes and Load reads back; ExportToDisk and PrintToPrinter render it (Salida.vb).
 Imports System.IO
-Imports System.Xml.Linq
 Imports CrystalDecisions.Shared
 
 Namespace CrystalDecisions.CrystalReports.Engine
@@ -132,14 +131,11 @@ Namespace CrystalDecisions.CrystalReports.Engine
         End Sub
 
         Public Sub ExportToDisk(ByVal formato As ExportFormatType, ByVal archivo As String)
-            Select Case formato
-                Case ExportFormatType.HTML32, ExportFormatType.HTML40
-                    File.WriteAllText(archivo, Salida.Html(Me), New System.Text.UTF8Encoding(False))
-                Case ExportFormatType.PortableDocFormat
-                    File.WriteAllBytes(archivo, Salida.Pdf(Me))
-                Case Else
-                    Throw New NotSupportedException("Formato de exportación no disponible: " & formato.ToString)
-            End Select
+            If formato = ExportFormatType.HTML40 Then
+                File.WriteAllText(archivo, Salida.Html(Me), New System.Text.UTF8Encoding(False))
+            Else
+                File.WriteAllBytes(archivo, Salida.Pdf(Me))
+            End If
         End Sub
 
         ''' <summary>Manda el reporte en PDF a la cola de CUPS de PrintOptions.PrinterName (lp -d).</summary>
@@ -272,16 +268,8 @@ Namespace CrystalDecisions.CrystalReports.Engine
 
         Public Sub New()
             Name = Me.GetType.Name
-            FileName = "rassdk://" & ResourceName
+            FileName = "rassdk://" & Me.GetType.Name & ".rpt"
         End Sub
-
-        Public Overridable Property ResourceName As String
-            Get
-                Return Me.GetType.Name & ".rpt"
-            End Get
-            Set(ByVal value As String)
-            End Set
-        End Property
     End Class
 
 End Namespace

@@ -1,7 +1,6 @@
 ' Stand-in renderer for the Crystal Reports runtime (not the real library): writes a report as HTML or as PDF
 ' (PDFsharp) with its name, text objects, parameter values and the rows of its data-source tables, and prints
 ' the PDF on a CUPS queue with lp.
-Imports System.Diagnostics
 Imports System.Globalization
 Imports System.IO
 Imports System.Net
@@ -62,7 +61,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
             If ds Is Nothing Then Exit Sub
             For Each t As Table In rep.Database.Tables
                 If Not ds.Tables.Contains(t.Name) Then Continue For
-                If t.Campos IsNot Nothing AndAlso t.Campos.Length = 0 Then Continue For
                 Dim dt As DataTable = ds.Tables(t.Name)
                 Dim campos As String()
                 If t.Campos Is Nothing Then

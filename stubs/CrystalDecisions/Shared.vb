@@ -3,19 +3,12 @@
 Namespace CrystalDecisions.Shared
 
     Public Enum ExportFormatType
-        NoFormat = 0
-        CrystalReport = 1
-        RichText = 2
-        WordForWindows = 3
-        Excel = 4
         PortableDocFormat = 5
-        HTML32 = 6
         HTML40 = 7
     End Enum
 
     Public Class ConnectionInfo
         Public Property ServerName As String = ""
-        Public Property DatabaseName As String = ""
         Public Property IntegratedSecurity As Boolean
     End Class
 

@@ -8,10 +8,7 @@ Imports QRCoder
 Namespace Gma.QrCodeNet.Encoding
 
     Public Enum ErrorCorrectionLevel
-        L
         M
-        Q
-        H
     End Enum
 
     ''' <summary>Módulos del código, sin zona de silencio; True es un módulo oscuro.</summary>
@@ -50,22 +47,13 @@ Namespace Gma.QrCodeNet.Encoding
     End Class
 
     Public Class QrEncoder
-        Public Property ErrorCorrectionLevel As ErrorCorrectionLevel
-
+        ''' <summary>M es el único nivel que se pide.</summary>
         Public Sub New(ByVal nivel As ErrorCorrectionLevel)
-            ErrorCorrectionLevel = nivel
         End Sub
 
         Public Function Encode(ByVal contenido As String) As QrCode
-            Dim nivel As QRCodeGenerator.ECCLevel
-            Select Case ErrorCorrectionLevel
-                Case ErrorCorrectionLevel.L : nivel = QRCodeGenerator.ECCLevel.L
-                Case ErrorCorrectionLevel.Q : nivel = QRCodeGenerator.ECCLevel.Q
-                Case ErrorCorrectionLevel.H : nivel = QRCodeGenerator.ECCLevel.H
-                Case Else : nivel = QRCodeGenerator.ECCLevel.M
-            End Select
             Using generador As New QRCodeGenerator
-                Using datos As QRCodeData = generador.CreateQrCode(contenido, nivel)
+                Using datos As QRCodeData = generador.CreateQrCode(contenido, QRCodeGenerator.ECCLevel.M)
                     ' QRCoder deja 4 módulos de silencio alrededor; la matriz de QrCode.Net no los lleva.
                     Const silencio As Integer = 4
                     Dim lado As Integer = datos.ModuleMatrix.Count - 2 * silencio
@@ -86,9 +74,7 @@ End Namespace
 Namespace Gma.QrCodeNet.Encoding.Windows.Render
 
     Public Enum QuietZoneModules
-        Zero = 0
         Two = 2
-        Four = 4
     End Enum
 
     Public Class FixedModuleSize

@@ -9,10 +9,6 @@ Namespace SelectPdf
     Public Class HtmlToImage
         Private Const Margen As Integer = 4
 
-        Public Sub New()
-            Me.New(1024)
-        End Sub
-
         Public Sub New(ByVal webPageWidth As Integer)
             Me.WebPageWidth = webPageWidth
         End Sub

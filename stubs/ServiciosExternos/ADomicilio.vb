@@ -19,11 +19,9 @@ Module ADomicilio
     End Class
 
     ReadOnly Ordenes As New Dictionary(Of String, Orden)
-    Dim SiguienteReferencia As Integer = 1
 
     Public Sub Reinicia()
         Ordenes.Clear()
-        SiguienteReferencia = 1
     End Sub
 
     Private Function LaOrden(branchId As String, orderId As String) As Orden
@@ -37,11 +35,11 @@ Module ADomicilio
     End Function
 
     Private Function Contesta(datos As JsonObject) As Respuesta
-        Return Respuesta.Json(200, New JsonObject From {{"Response", New JsonObject From {{"ReturnCode", 0}, {"ReturnMessage", "OK"}}}, {"Data", datos}})
+        Return Respuesta.Json(200, New JsonObject From {{"Response", New JsonObject From {{"ReturnMessage", "OK"}}}, {"Data", datos}})
     End Function
 
     Private Function Rechaza(estado As Integer, mensaje As String) As Respuesta
-        Return Respuesta.Json(estado, New JsonObject From {{"Response", New JsonObject From {{"ReturnCode", 1}, {"ReturnMessage", mensaje}}}})
+        Return Respuesta.Json(estado, New JsonObject From {{"Response", New JsonObject From {{"ReturnMessage", mensaje}}}})
     End Function
 
     Public Function Atiende(p As Peticion) As Respuesta
@@ -62,7 +60,7 @@ Module ADomicilio
                     o.OrderPOSNumber = Texto(cuerpo("OrderPOSNumber"))
                     Return Qr(p, o, "puntos")
                 Case Else
-                    Return Contesta(New JsonObject From {{"BranchId", o.BranchId}, {"OrderId", o.OrderId}, {"PaymentList", o.Pagos.DeepClone()}})
+                    Return Contesta(New JsonObject From {{"PaymentList", o.Pagos.DeepClone()}})
             End Select
         End If
         ruta = p.Bajo("/pruebas/adomicilio")
@@ -83,23 +81,17 @@ Module ADomicilio
         Dim textoQr As String = "https://adomicil.io/" & accion & "/" & o.BranchId & "/" & o.OrderId & "?total=" & o.Total.ToString(CultureInfo.InvariantCulture) &
             If(accion = "puntos", "&cheque=" & o.OrderPOSNumber, "&tip=" & o.Tip.ToString(CultureInfo.InvariantCulture))
         o.Qrs.Add(textoQr)
-        Return Contesta(New JsonObject From {{"BranchId", o.BranchId}, {"OrderId", o.OrderId},
-                                             {"Qr", New JsonObject From {{"Text", textoQr}, {"Uri", "data:image/png;base64," & Convert.ToBase64String(PngQr(textoQr))}}}})
+        Return Contesta(New JsonObject From {{"Qr", New JsonObject From {{"Uri", "data:image/png;base64," & Convert.ToBase64String(PngQr(textoQr))}}}})
     End Function
 
-    ' Test only: the diner pays (part of) an order. Reference defaults to a new unique one.
+    ' Test only: the diner pays (part of) an order.
     Private Function RegistraPago(p As Peticion) As Respuesta
         Dim cuerpo As JsonNode = p.CuerpoJson()
         If cuerpo Is Nothing OrElse Numero(cuerpo("BranchId")) Is Nothing OrElse Numero(cuerpo("OrderId")) Is Nothing OrElse Numero(cuerpo("Amount")) Is Nothing Then
             Return Respuesta.Json(400, New JsonObject From {{"error", "Se requieren BranchId, OrderId y Amount"}})
         End If
         Dim o As Orden = LaOrden(Texto(cuerpo("BranchId")), Texto(cuerpo("OrderId")))
-        Dim referencia As String = Texto(cuerpo("Reference"))
-        If String.IsNullOrEmpty(referencia) Then
-            referencia = "AD" & SiguienteReferencia.ToString("00000000")
-            SiguienteReferencia += 1
-        End If
-        Dim pago As New JsonObject From {{"Amount", Numero(cuerpo("Amount")).Value}, {"Tip", If(Numero(cuerpo("Tip")), 0D)}, {"Reference", referencia}}
+        Dim pago As New JsonObject From {{"Amount", Numero(cuerpo("Amount")).Value}, {"Tip", If(Numero(cuerpo("Tip")), 0D)}, {"Reference", Texto(cuerpo("Reference"))}}
         o.Pagos.Add(pago)
         Return Respuesta.Json(200, pago.DeepClone())
     End Function
@@ -109,7 +101,6 @@ Module ADomicilio
         For Each q In o.Qrs
             qrs.Add(q)
         Next
-        Return New JsonObject From {{"BranchId", o.BranchId}, {"OrderId", o.OrderId}, {"Total", o.Total}, {"Tip", o.Tip},
-                                    {"OrderPOSNumber", o.OrderPOSNumber}, {"Qrs", qrs}, {"PaymentList", o.Pagos.DeepClone()}}
+        Return New JsonObject From {{"Total", o.Total}, {"Tip", o.Tip}, {"Qrs", qrs}}
     End Function
 End Module

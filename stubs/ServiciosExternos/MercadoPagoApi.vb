@@ -3,7 +3,6 @@
 ' in-store QR orders (mpmobile/instore/qr/{collector}/{external_id}), v1/payments/search, and the QR
 ' images it hands out in pos.qr.image. It answers only from the stores, points of sale, orders and
 ' payments it keeps; no payment exists until a test registers one through POST /pruebas/mercadopago/pago.
-Imports System.Globalization
 Imports System.Text.Json.Nodes
 
 Module MercadoPagoApi
@@ -23,7 +22,7 @@ Module MercadoPagoApi
     End Sub
 
     Private Function Error_(estado As Integer, clave As String, mensaje As String) As Respuesta
-        Return Respuesta.Json(estado, New JsonObject From {{"message", mensaje}, {"error", clave}, {"status", estado}, {"cause", New JsonArray}})
+        Return Respuesta.Json(estado, New JsonObject From {{"message", mensaje}, {"error", clave}})
     End Function
 
     Private Function Token(p As Peticion) As String
@@ -56,7 +55,7 @@ Module MercadoPagoApi
             If partes.Length = 4 AndAlso partes(1) = "users" AndAlso partes(3) = "stores" AndAlso p.Metodo = "POST" Then Return CreaSucursal(p, partes(2))
             If ruta = "/pos" AndAlso p.Metodo = "GET" Then Return BuscaCajas(p)
             If ruta = "/pos" AndAlso p.Metodo = "POST" Then Return CreaCaja(p)
-            If partes.Length = 6 AndAlso ruta.StartsWith("/mpmobile/instore/qr/") AndAlso p.Metodo = "POST" Then Return CreaOrden(p, partes(4), partes(5))
+            If partes.Length = 6 AndAlso ruta.StartsWith("/mpmobile/instore/qr/") AndAlso p.Metodo = "POST" Then Return CreaOrden(p, partes(5))
             If ruta = "/v1/payments/search" AndAlso p.Metodo = "GET" Then Return BuscaPagos(p)
             Return Nothing
         End If
@@ -82,8 +81,7 @@ Module MercadoPagoApi
     Private Function CreaSucursal(p As Peticion, usuario As String) As Respuesta
         Dim cuerpo As JsonObject = TryCast(p.CuerpoJson(), JsonObject)
         If cuerpo Is Nothing OrElse String.IsNullOrEmpty(Texto(cuerpo("name"))) Then Return Error_(400, "bad_request", "name is required")
-        Dim sucursal As New JsonObject From {{"id", SiguienteId.ToString()}, {"user_id", usuario}, {"name", Texto(cuerpo("name"))}, {"external_id", Texto(cuerpo("external_id"))},
-                                             {"date_creation", Date.UtcNow.ToString("yyyy-MM-ddTHH:mm:ss.fffZ")}}
+        Dim sucursal As New JsonObject From {{"id", SiguienteId.ToString()}, {"user_id", usuario}, {"name", Texto(cuerpo("name"))}}
         SiguienteId += 1
         Sucursales.Add(sucursal)
         Return Respuesta.Json(201, sucursal.DeepClone())
@@ -93,16 +91,14 @@ Module MercadoPagoApi
     Private Function CajaEnJson(p As Peticion, caja As JsonObject) As JsonObject
         Dim c As JsonObject = caja.DeepClone().AsObject()
         Dim imagen As String = p.Origen & "/mercadopago/instore/merchant/qr/" & Texto(caja("id")) & "/" & Texto(caja("uuid")) & ".png"
-        c("qr") = New JsonObject From {{"image", imagen}, {"template_document", imagen.Replace(".png", ".pdf")}, {"template_image", imagen}}
+        c("qr") = New JsonObject From {{"image", imagen}}
         Return c
     End Function
 
     Private Function BuscaCajas(p As Peticion) As Respuesta
         Dim lista As New List(Of JsonObject)
         For Each c In Cajas
-            If (p.Consulta("external_id") Is Nothing OrElse Texto(c("external_id")) = p.Consulta("external_id")) AndAlso
-               (p.Consulta("store_id") Is Nothing OrElse Texto(c("store_id")) = p.Consulta("store_id")) AndAlso
-               (p.Consulta("id") Is Nothing OrElse Texto(c("id")) = p.Consulta("id")) Then lista.Add(CajaEnJson(p, c))
+            If Texto(c("external_id")) = p.Consulta("external_id") Then lista.Add(CajaEnJson(p, c))
         Next
         Return Pagina(p, lista, 50)
     End Function
@@ -114,9 +110,7 @@ Module MercadoPagoApi
         Dim externo As String = Texto(cuerpo("external_id"))
         If String.IsNullOrEmpty(externo) OrElse String.IsNullOrEmpty(Texto(cuerpo("name"))) Then Return Error_(400, "bad_request", "name and external_id are required")
         If Cajas.Exists(Function(c) Texto(c("external_id")) = externo) Then Return Error_(400, "point_of_sale_exists", "Point of sale with corresponding user and id exists")
-        Dim caja As New JsonObject From {{"id", SiguienteId}, {"name", Texto(cuerpo("name"))}, {"fixed_amount", If(Texto(cuerpo("fixed_amount")) = "true", True, False)},
-                                         {"category", Numero(cuerpo("category"))}, {"store_id", Texto(cuerpo("store_id"))}, {"external_id", externo},
-                                         {"uuid", Guid.NewGuid().ToString("N")}, {"status", "active"}, {"date_created", Date.UtcNow.ToString("yyyy-MM-ddTHH:mm:ss.fffZ")}}
+        Dim caja As New JsonObject From {{"id", SiguienteId}, {"external_id", externo}, {"uuid", Guid.NewGuid().ToString("N")}}
         SiguienteId += 1
         Cajas.Add(caja)
         Return Respuesta.Json(201, CajaEnJson(p, caja))
@@ -130,7 +124,7 @@ Module MercadoPagoApi
     End Function
 
     ' Puts an order on a point of sale's QR; it replaces the order there before.
-    Private Function CreaOrden(p As Peticion, colector As String, externo As String) As Respuesta
+    Private Function CreaOrden(p As Peticion, externo As String) As Respuesta
         If Not Cajas.Exists(Function(c) Texto(c("external_id")) = externo) Then Return Error_(404, "point_of_sale_not_found", "Point of sale not found")
         Dim orden As JsonObject = TryCast(p.CuerpoJson(), JsonObject)
         If orden Is Nothing Then Return Error_(400, "bad_request", "Invalid JSON body")
@@ -140,23 +134,19 @@ Module MercadoPagoApi
         For Each item In items
             total += If(Numero(item("unit_price")), 0D) * If(Numero(item("quantity")), 1D)
         Next
-        orden("collector_id") = colector
-        orden("external_id") = externo
         orden("total_amount") = total
         orden("ttl") = p.Encabezados("X-Ttl-Store-Preference")
-        orden("date_created") = Date.UtcNow.ToString("yyyy-MM-ddTHH:mm:ss.fffZ")
         Ordenes(externo) = orden
         Return Respuesta.Json(200, orden.DeepClone())
     End Function
 
-    ' Filters on any payment field the query names (external_reference, id, status, ...).
+    ' Filters on the payment fields the query names (external_reference or id).
     Private Function BuscaPagos(p As Peticion) As Respuesta
-        Dim ignorados As String() = {"access_token", "limit", "offset", "sort", "criteria", "range", "begin_date", "end_date"}
         Dim lista As New List(Of JsonObject)
         For Each pago In Pagos
             Dim coincide As Boolean = True
             For Each clave As String In p.Consulta.AllKeys
-                If clave Is Nothing OrElse Array.IndexOf(ignorados, clave) >= 0 Then Continue For
+                If clave = "access_token" Then Continue For
                 If Texto(pago(clave)) <> p.Consulta(clave) Then coincide = False
             Next
             If coincide Then lista.Add(pago)
@@ -164,31 +154,12 @@ Module MercadoPagoApi
         Return Pagina(p, lista, 30)
     End Function
 
-    ' Test only: a diner pays. {"external_id": point of sale} pays the order on that QR (which then
-    ' leaves it); otherwise "external_reference" and "transaction_amount" say what is paid.
-    ' "status" is "approved" unless given (e.g. "rejected").
+    ' Test only: a diner pays: "external_reference" is what is paid; "status" is "approved" unless given (e.g. "rejected").
     Private Function RegistraPago(p As Peticion) As Respuesta
         Dim cuerpo As JsonObject = TryCast(p.CuerpoJson(), JsonObject)
-        If cuerpo Is Nothing Then Return Error_(400, "bad_request", "Invalid JSON body")
-        Dim referencia As String = Texto(cuerpo("external_reference"))
-        Dim monto As Decimal? = Numero(cuerpo("transaction_amount"))
-        Dim colector As String = Nothing
-        Dim externo As String = Texto(cuerpo("external_id"))
-        If externo IsNot Nothing Then
-            Dim orden As JsonObject = Nothing
-            If Not Ordenes.TryGetValue(externo, orden) Then Return Error_(404, "not_found", "No hay orden en la caja " & externo)
-            referencia = Texto(orden("external_reference"))
-            If monto Is Nothing Then monto = Numero(orden("total_amount"))
-            colector = Texto(orden("collector_id"))
-            Ordenes.Remove(externo)
-        End If
-        If referencia Is Nothing OrElse monto Is Nothing Then Return Error_(400, "bad_request", "Se requiere external_id, o external_reference y transaction_amount")
-        Dim estado As String = If(Texto(cuerpo("status")), "approved")
-        Dim ahora As String = Date.UtcNow.ToString("yyyy-MM-ddTHH:mm:ss.fffZ")
-        Dim pago As New JsonObject From {{"id", 1000000000L + SiguienteId}, {"status", estado}, {"status_detail", If(estado = "approved", "accredited", "cc_rejected_other_reason")},
-                                         {"external_reference", referencia}, {"transaction_amount", monto.Value}, {"currency_id", "MXN"},
-                                         {"payment_method_id", "account_money"}, {"payment_type_id", "account_money"}, {"collector_id", colector},
-                                         {"date_created", ahora}, {"date_approved", If(estado = "approved", ahora, Nothing)}, {"date_last_updated", ahora}}
+        Dim referencia As String = If(cuerpo Is Nothing, Nothing, Texto(cuerpo("external_reference")))
+        If referencia Is Nothing Then Return Error_(400, "bad_request", "Se requiere external_reference")
+        Dim pago As New JsonObject From {{"id", 1000000000L + SiguienteId}, {"status", If(Texto(cuerpo("status")), "approved")}, {"external_reference", referencia}}
         SiguienteId += 1
         Pagos.Add(pago)
         Return Respuesta.Json(201, pago.DeepClone())

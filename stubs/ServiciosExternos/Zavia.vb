@@ -9,9 +9,6 @@ Module Zavia
         Public FolioID As String
         Public Nombre As String
         Public Apellidos As String
-        Public TicketAbierto As Boolean
-        ' "openticket" / "closeticket", in the order they arrived.
-        Public Avisos As New List(Of String)
         ' Each smartNet call as it was received: {"Charges"|"Refunds": {Tip, Courtesy, Products}}.
         Public Cargos As New JsonArray
     End Class
@@ -42,8 +39,7 @@ Module Zavia
         If ruta IsNot Nothing Then
             Select Case p.Metodo & " " & ruta
                 Case "GET /check_room2" : Return RevisaHabitacion(p)
-                Case "PUT /openticket" : Return AvisoTicket(p, True)
-                Case "PUT /closeticket" : Return AvisoTicket(p, False)
+                Case "PUT /openticket", "PUT /closeticket" : Return AvisoTicket(p)
                 Case "PUT /smartNet" : Return Cargo(p)
             End Select
             Return Nothing
@@ -64,18 +60,16 @@ Module Zavia
         If cuarto Is Nothing OrElse Not Huespedes.TryGetValue(cuarto, h) Then
             Return Falla("La habitación " & cuarto & " no tiene huésped registrado")
         End If
-        Return Respuesta.Json(200, New JsonObject From {{"Status", "success"}, {"RoomNumber", h.Habitacion}, {"FolioID", h.FolioID}, {"Name", h.Nombre}, {"LastName", h.Apellidos}})
+        Return Respuesta.Json(200, New JsonObject From {{"Status", "success"}, {"FolioID", h.FolioID}, {"Name", h.Nombre}, {"LastName", h.Apellidos}})
     End Function
 
-    Private Function AvisoTicket(p As Peticion, abre As Boolean) As Respuesta
+    Private Function AvisoTicket(p As Peticion) As Respuesta
         Dim cuerpo As JsonNode = p.CuerpoJson()
         If cuerpo Is Nothing Then Return Respuesta.Json(400, New JsonObject From {{"Status", "error"}, {"Message", "JSON inválido"}})
         Dim folio As String = Texto(cuerpo("FolioID"))
         Dim h As Huesped = PorFolio(folio)
         If h Is Nothing Then Return Falla("El folio " & folio & " no existe")
-        h.TicketAbierto = abre
-        h.Avisos.Add(If(abre, "openticket", "closeticket"))
-        Return Respuesta.Json(200, New JsonObject From {{"Status", "success"}, {"FolioID", h.FolioID}})
+        Return Respuesta.Json(200, New JsonObject From {{"Status", "success"}})
     End Function
 
     Private Function Cargo(p As Peticion) As Respuesta
@@ -119,11 +113,6 @@ Module Zavia
     End Function
 
     Private Function FolioEnJson(h As Huesped) As JsonObject
-        Dim avisos As New JsonArray
-        For Each a In h.Avisos
-            avisos.Add(a)
-        Next
-        Return New JsonObject From {{"RoomNumber", h.Habitacion}, {"FolioID", h.FolioID}, {"Name", h.Nombre}, {"LastName", h.Apellidos},
-                                    {"TicketAbierto", h.TicketAbierto}, {"Avisos", avisos}, {"Cargos", h.Cargos.DeepClone()}}
+        Return New JsonObject From {{"FolioID", h.FolioID}, {"Cargos", h.Cargos.DeepClone()}}
     End Function
 End Module

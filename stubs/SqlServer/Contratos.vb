@@ -11,11 +11,9 @@ Public Enum TipoSql
     Money
     [Decimal]
     Float
-    Real
     DateTime
     NVarChar
     VarBinary
-    UniqueIdentifier
 End Enum
 
 Public Class ColumnaSql
@@ -29,7 +27,7 @@ End Class
 Public Class ResultadoSql
     ''' <summary>Nothing when the statement returns no row set.</summary>
     Public Columnas As List(Of ColumnaSql)
-    ''' <summary>Values: Integer, Long, Short, Byte, Boolean, Decimal, Double, Single, DateTime, String, Byte(), Guid or DBNull.Value.</summary>
+    ''' <summary>Values: Integer, Long, Short, Byte, Boolean, Decimal, Double, DateTime, String, Byte() or DBNull.Value.</summary>
     Public Filas As New List(Of Object())
     ''' <summary>Rows returned or affected, for the DONE token; -1 when the statement has no count (DECLARE, SET, IF...).</summary>
     Public FilasAfectadas As Integer = -1
@@ -56,15 +54,12 @@ Public Class ErrorSql
     End Sub
 End Class
 
-''' <summary>One client connection: its database, its open transaction, its last identity.</summary>
+''' <summary>One client connection: its database.</summary>
 Public Interface ISesionSql
     Inherits IDisposable
     ReadOnly Property BaseDeDatos As String
     ''' <summary>Runs a batch (or the statement of an sp_executesql call with its parameters); one ResultadoSql per statement that the client sees a DONE for.</summary>
     Function Ejecuta(sql As String, parametros As IList(Of ParametroSql)) As List(Of ResultadoSql)
-    Sub IniciaTransaccion()
-    Sub ConfirmaTransaccion()
-    Sub DeshaceTransaccion()
 End Interface
 
 Public Interface IMotorSql

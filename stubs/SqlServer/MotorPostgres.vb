@@ -97,16 +97,6 @@ Public Class MotorPostgres
                 traductor.CreaTabla(DirectCast(st, Microsoft.SqlServer.TransactSql.ScriptDom.CreateTableStatement), True)
             Case TypeOf st Is Microsoft.SqlServer.TransactSql.ScriptDom.CreateViewStatement
                 traductor.CreaVista(DirectCast(st, Microsoft.SqlServer.TransactSql.ScriptDom.CreateViewStatement), True)
-            Case TypeOf st Is Microsoft.SqlServer.TransactSql.ScriptDom.AlterTableAddTableElementStatement
-                traductor.AlteraTabla(DirectCast(st, Microsoft.SqlServer.TransactSql.ScriptDom.AlterTableAddTableElementStatement), True)
-            Case TypeOf st Is Microsoft.SqlServer.TransactSql.ScriptDom.IfStatement
-                Dim s = DirectCast(st, Microsoft.SqlServer.TransactSql.ScriptDom.IfStatement)
-                Registra(s.ThenStatement, traductor)
-                If s.ElseStatement IsNot Nothing Then Registra(s.ElseStatement, traductor)
-            Case TypeOf st Is Microsoft.SqlServer.TransactSql.ScriptDom.BeginEndBlockStatement
-                For Each interior In DirectCast(st, Microsoft.SqlServer.TransactSql.ScriptDom.BeginEndBlockStatement).StatementList.Statements
-                    Registra(interior, traductor)
-                Next
         End Select
     End Sub
 

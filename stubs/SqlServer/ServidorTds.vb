@@ -44,7 +44,6 @@ Friend Class ConexionTds
     Private Const PAQ_RPC As Byte = &H3
     Private Const PAQ_RESPUESTA As Byte = &H4
     Private Const PAQ_ATENCION As Byte = &H6
-    Private Const PAQ_TRANSACCION As Byte = &HE
     Private Const PAQ_LOGIN7 As Byte = &H10
     Private Const PAQ_PRELOGIN As Byte = &H12
     ' Tokens
@@ -74,9 +73,6 @@ Friend Class ConexionTds
     Private flujo As NetworkStream
     Private tamañoPaquete As Integer = 4096
     Private sesion As ISesionSql
-    ''' <summary>Descriptor of the open transaction-manager transaction; 0 = none.</summary>
-    Private transaccion As Long
-    Private ultimaTransaccion As Long
     Private ReadOnly respuesta As New MemoryStream()
     Private ReadOnly esc As New BinaryWriter(respuesta, Encoding.Unicode)
 
@@ -90,16 +86,14 @@ Friend Class ConexionTds
             cliente.NoDelay = True
             flujo = cliente.GetStream()
             Do
-                Dim tipo As Byte, reinicia As Boolean
-                Dim datos = LeeMensaje(tipo, reinicia)
+                Dim tipo As Byte
+                Dim datos = LeeMensaje(tipo)
                 If datos Is Nothing Then Exit Do
-                If reinicia Then ReiniciaSesion()
                 Select Case tipo
                     Case PAQ_PRELOGIN : Prelogin()
                     Case PAQ_LOGIN7 : If Not Login(datos) Then Exit Do
                     Case PAQ_LOTE : Lote(datos)
                     Case PAQ_RPC : Rpc(datos)
-                    Case PAQ_TRANSACCION : GestorTransacciones(datos)
                     Case PAQ_ATENCION : Atencion()
                     Case Else : Throw New InvalidDataException("TDS packet type 0x" & tipo.ToString("X2") & " is not supported")
                 End Select
@@ -119,7 +113,7 @@ Friend Class ConexionTds
 #Region "Packets"
 
     ''' <summary>Reads one client message (all its packets up to EOM); Nothing when the client closed the connection.</summary>
-    Private Function LeeMensaje(ByRef tipo As Byte, ByRef reinicia As Boolean) As Byte()
+    Private Function LeeMensaje(ByRef tipo As Byte) As Byte()
         Dim cuerpo As New MemoryStream()
         Dim primero = True
         Do
@@ -127,10 +121,7 @@ Friend Class ConexionTds
             If Not LeeExacto(cabecera, 8, primero) Then Return Nothing
             Dim largo = cabecera(2) * 256 + cabecera(3)
             If largo < 8 Then Throw New InvalidDataException("TDS packet length " & largo)
-            If primero Then
-                tipo = cabecera(0)
-                reinicia = (cabecera(1) And &H8) <> 0
-            End If
+            If primero Then tipo = cabecera(0)
             Dim carga(largo - 9) As Byte
             LeeExacto(carga, largo - 8, False)
             cuerpo.Write(carga, 0, carga.Length)
@@ -239,17 +230,6 @@ Friend Class ConexionTds
         Return True
     End Function
 
-    ''' <summary>RESETCONNECTION on a pooled connection: drop the transaction the previous user left open.</summary>
-    Private Sub ReiniciaSesion()
-        If transaccion = 0 Then Return
-        transaccion = 0
-        Try
-            sesion.DeshaceTransaccion()
-        Catch ex As Exception
-            Console.Error.WriteLine("SqlServer stand-in: rollback on connection reset: " & ex.Message)
-        End Try
-    End Sub
-
 #End Region
 
 #Region "Requests"
@@ -352,43 +332,6 @@ Friend Class ConexionTds
         End Try
     End Sub
 
-    Private Sub GestorTransacciones(datos As Byte())
-        Dim l As New LectorTds(datos, SaltaCabeceras(datos))
-        Dim pedido = l.U16()
-        Try
-            Select Case pedido
-                Case 5 ' TM_BEGIN_XACT
-                    sesion.IniciaTransaccion()
-                    ultimaTransaccion += 1
-                    transaccion = ultimaTransaccion
-                    EscribeCambioEntorno(8, BytesB(BitConverter.GetBytes(transaccion)), BytesB({}))
-                Case 7 ' TM_COMMIT_XACT
-                    sesion.ConfirmaTransaccion()
-                    EscribeCambioEntorno(9, BytesB({}), BytesB(BitConverter.GetBytes(transaccion)))
-                    transaccion = 0
-                Case 8 ' TM_ROLLBACK_XACT
-                    Dim anterior = transaccion
-                    transaccion = 0
-                    Try
-                        sesion.DeshaceTransaccion()
-                    Finally
-                        EscribeCambioEntorno(10, BytesB({}), BytesB(BitConverter.GetBytes(anterior)))
-                    End Try
-                Case Else
-                    Throw New ErrorSql("Transaction manager request " & pedido & " is not supported.")
-            End Select
-            EscribeDone(TOK_DONE, 0, 0, 0)
-        Catch ex As ErrorSql
-            EscribeError(ex.Numero, ex.Severidad, ex.Message)
-            EscribeDone(TOK_DONE, DONE_ERROR, 0, 0)
-        Catch ex As Exception
-            Console.Error.WriteLine("SqlServer stand-in: transaction request " & pedido & ": " & ex.ToString())
-            EscribeError(50000, 16, ex.Message)
-            EscribeDone(TOK_DONE, DONE_ERROR, 0, 0)
-        End Try
-        Envia()
-    End Sub
-
     ''' <summary>ATTENTION: the reply to the request was already sent, so acknowledge at once.</summary>
     Private Sub Atencion()
         EscribeDone(TOK_DONE, DONE_ATTN, 0, 0)
@@ -411,20 +354,18 @@ Friend Class ConexionTds
             Case &H34 : p.Tipo = TipoSql.SmallInt : p.Valor = l.I16()
             Case &H38 : p.Tipo = TipoSql.Int : p.Valor = l.I32()
             Case &H7F : p.Tipo = TipoSql.BigInt : p.Valor = l.I64()
-            Case &H3B : p.Tipo = TipoSql.Real : p.Valor = BitConverter.ToSingle(l.Bytes(4), 0)
             Case &H3E : p.Tipo = TipoSql.Float : p.Valor = BitConverter.ToDouble(l.Bytes(8), 0)
             Case &H3C, &H7A : p.Tipo = TipoSql.Money : p.Valor = LeeMoney(l, If(tipo = &H3C, 8, 4))
             Case &H3D, &H3A : p.Tipo = TipoSql.DateTime : p.Valor = LeeDateTime(l, If(tipo = &H3D, 8, 4))
-            Case &H26, &H68, &H6D, &H6E, &H6F, &H24 ' INTN, BITN, FLTN, MONEYN, DATETIMN, GUID
+            Case &H26, &H68, &H6D, &H6E, &H6F ' INTN, BITN, FLTN, MONEYN, DATETIMN
                 Dim maximo = l.Byte1()
                 Dim largo = l.Byte1()
                 Select Case tipo
                     Case &H26 : p.Tipo = If(maximo = 8, TipoSql.BigInt, If(maximo = 2, TipoSql.SmallInt, If(maximo = 1, TipoSql.TinyInt, TipoSql.Int)))
                     Case &H68 : p.Tipo = TipoSql.Bit
-                    Case &H6D : p.Tipo = If(maximo = 4, TipoSql.Real, TipoSql.Float)
+                    Case &H6D : p.Tipo = TipoSql.Float
                     Case &H6E : p.Tipo = TipoSql.Money
                     Case &H6F : p.Tipo = TipoSql.DateTime
-                    Case &H24 : p.Tipo = TipoSql.UniqueIdentifier
                 End Select
                 If largo > 0 Then
                     Select Case tipo
@@ -436,11 +377,9 @@ Friend Class ConexionTds
                                 Case Else : p.Valor = l.I64()
                             End Select
                         Case &H68 : p.Valor = l.Byte1() <> 0
-                        Case &H6D
-                            p.Valor = If(largo = 4, CObj(BitConverter.ToSingle(l.Bytes(4), 0)), CObj(BitConverter.ToDouble(l.Bytes(8), 0)))
+                        Case &H6D : p.Valor = BitConverter.ToDouble(l.Bytes(8), 0)
                         Case &H6E : p.Valor = LeeMoney(l, largo)
                         Case &H6F : p.Valor = LeeDateTime(l, largo)
-                        Case &H24 : p.Valor = New Guid(l.Bytes(16))
                     End Select
                 End If
             Case &H6A, &H6C ' DECIMALN, NUMERICN
@@ -450,20 +389,6 @@ Friend Class ConexionTds
                 Dim escala = l.Byte1()
                 Dim largo = l.Byte1()
                 If largo > 0 Then p.Valor = LeeDecimal(l, largo, escala)
-            Case &H28 ' DATE
-                p.Tipo = TipoSql.DateTime
-                Dim largo = l.Byte1()
-                If largo > 0 Then p.Valor = DateTime.MinValue.AddDays(l.U24())
-            Case &H2A ' DATETIME2(scale)
-                p.Tipo = TipoSql.DateTime
-                Dim escala = l.Byte1()
-                Dim largo = l.Byte1()
-                If largo > 0 Then
-                    Dim bytesHora = largo - 3
-                    Dim hora = New BigInteger(l.Bytes(bytesHora).Concat({CByte(0)}).ToArray())
-                    Dim ticks = CLng(hora) * CLng(Math.Pow(10, 7 - escala))
-                    p.Valor = DateTime.MinValue.AddDays(l.U24()).AddTicks(ticks)
-                End If
             Case &HA5, &HAD ' BIGVARBINARY, BIGBINARY
                 p.Tipo = TipoSql.VarBinary
                 Dim maximo = l.U16()
@@ -481,20 +406,6 @@ Friend Class ConexionTds
                 l.Bytes(5)
                 Dim valor = If(maximo = &HFFFF, l.Plp(), l.BytesU16())
                 If valor IsNot Nothing Then p.Valor = Encoding.Unicode.GetString(valor)
-            Case &H22 ' IMAGE
-                p.Tipo = TipoSql.VarBinary
-                l.I32()
-                Dim largo = l.I32()
-                If largo >= 0 Then p.Valor = l.Bytes(largo)
-            Case &H23, &H63 ' TEXT, NTEXT
-                p.Tipo = TipoSql.NVarChar
-                l.I32()
-                l.Bytes(5)
-                Dim largo = l.I32()
-                If largo >= 0 Then
-                    Dim valor = l.Bytes(largo)
-                    p.Valor = If(tipo = &H63, Encoding.Unicode.GetString(valor), Encoding.GetEncoding(1252).GetString(valor))
-                End If
             Case Else
                 Throw New InvalidDataException("Parameter " & p.Nombre & ": TDS type 0x" & tipo.ToString("X2") & " is not supported")
         End Select
@@ -630,7 +541,6 @@ Friend Class ConexionTds
                 Case TipoSql.Money : esc.Write(New Byte() {&H6E, 8})
                 Case TipoSql.Decimal : esc.Write(New Byte() {&H6A, 17, col.Precision, col.Escala})
                 Case TipoSql.Float : esc.Write(New Byte() {&H6D, 8})
-                Case TipoSql.Real : esc.Write(New Byte() {&H6D, 4})
                 Case TipoSql.DateTime : esc.Write(New Byte() {&H6F, 8})
                 Case TipoSql.NVarChar
                     esc.Write(CByte(&HE7))
@@ -639,7 +549,6 @@ Friend Class ConexionTds
                 Case TipoSql.VarBinary
                     esc.Write(CByte(&HA5))
                     esc.Write(If(largos(c), CUShort(&HFFFF), CUShort(8000)))
-                Case TipoSql.UniqueIdentifier : esc.Write(New Byte() {&H24, 16})
             End Select
             EscribeTextoB(If(col.Nombre, ""))
         Next
@@ -708,7 +617,6 @@ Friend Class ConexionTds
                 esc.Write(If(d < 0, CByte(0), CByte(1)))
                 esc.Write(b)
             Case TipoSql.Float : esc.Write(CByte(8)) : esc.Write(Convert.ToDouble(v))
-            Case TipoSql.Real : esc.Write(CByte(4)) : esc.Write(Convert.ToSingle(v))
             Case TipoSql.DateTime
                 Dim f = Convert.ToDateTime(v)
                 Dim dias = (f.Date - Base1900).Days
@@ -717,10 +625,6 @@ Friend Class ConexionTds
                 esc.Write(CByte(8))
                 esc.Write(dias)
                 esc.Write(CUInt(tercios))
-            Case TipoSql.UniqueIdentifier
-                Dim g = If(TypeOf v Is Guid, CType(v, Guid), Guid.Parse(Texto(v)))
-                esc.Write(CByte(16))
-                esc.Write(g.ToByteArray())
         End Select
     End Sub
 
@@ -768,11 +672,6 @@ Friend Class LectorTds
     Public Function I16() As Short
         pos += 2
         Return BitConverter.ToInt16(datos, pos - 2)
-    End Function
-
-    Public Function U24() As Integer
-        pos += 3
-        Return datos(pos - 3) Or (CInt(datos(pos - 2)) << 8) Or (CInt(datos(pos - 1)) << 16)
     End Function
 
     Public Function I32() As Integer

@@ -1,4 +1,4 @@
-' Stand-in for SQL Server (not the real product): one client session. It runs the batch's DECLARE, SET @v,
+' Stand-in for SQL Server (not the real product): one client session. It runs the batch's DECLARE,
 ' SELECT @v =, IF/ELSE and BEGIN...END itself and sends every other statement, printed as PostgreSQL, to its
 ' own PostgreSQL connection.
 Imports System.Globalization
@@ -17,7 +17,6 @@ Public Class SesionPostgres
     Private ReadOnly _base As String
     Private ReadOnly _esquema As EsquemaTsql
     Private ReadOnly _con As NpgsqlConnection
-    Private _tx As NpgsqlTransaction
     Private ReadOnly _variables As New Dictionary(Of String, VariableLote)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly _parametros As New Dictionary(Of String, ParametroSql)(StringComparer.OrdinalIgnoreCase)
     Private _identidad As Object = DBNull.Value
@@ -68,7 +67,6 @@ Public Class SesionPostgres
         Catch ex As NpgsqlException
             Throw New ErrorSql(ex.Message) With {.Resultados = _resultados}
         Catch ex As InvalidCastException
-            If Traza Then Console.Error.WriteLine(ex.ToString())
             Throw New ErrorSql("Conversion failed: " & ex.Message, 245) With {.Resultados = _resultados}
         Catch ex As OverflowException
             Throw New ErrorSql("Arithmetic overflow error: " & ex.Message, 8115) With {.Resultados = _resultados}
@@ -99,21 +97,6 @@ Public Class SesionPostgres
                     If d.Value IsNot Nothing Then v.Valor = Evalua(d.Value, v)
                     _variables(d.VariableName.Value) = v
                 Next
-            Case TypeOf st Is SetVariableStatement
-                Dim s = DirectCast(st, SetVariableStatement)
-                Dim v = Variable(s.Variable.Name)
-                Dim expr = s.Expression
-                If s.AssignmentKind <> AssignmentKind.Equals Then
-                    Dim b As New BinaryExpression() With {.FirstExpression = s.Variable, .SecondExpression = expr}
-                    Select Case s.AssignmentKind
-                        Case AssignmentKind.AddEquals : b.BinaryExpressionType = BinaryExpressionType.Add
-                        Case AssignmentKind.SubtractEquals : b.BinaryExpressionType = BinaryExpressionType.Subtract
-                        Case AssignmentKind.MultiplyEquals : b.BinaryExpressionType = BinaryExpressionType.Multiply
-                        Case Else : b.BinaryExpressionType = BinaryExpressionType.Divide
-                    End Select
-                    expr = b
-                End If
-                v.Valor = Evalua(expr, v)
             Case TypeOf st Is IfStatement
                 Dim s = DirectCast(st, IfStatement)
                 Dim cierto = Convert.ToInt32(Escalar("SELECT CASE WHEN " & _traductor.Bool(s.Predicate) & " THEN 1 ELSE 0 END")) = 1
@@ -126,8 +109,6 @@ Public Class SesionPostgres
                 For Each interior In DirectCast(st, BeginEndBlockStatement).StatementList.Statements
                     If Not Sentencia(interior) Then Return False
                 Next
-            Case TypeOf st Is ReturnStatement
-                Return False
             Case TypeOf st Is TruncateTableStatement
                 Dim t = DirectCast(st, TruncateTableStatement)
                 Ddl({"TRUNCATE TABLE " & TraductorTsql.NombreTabla(t.TableName) & " RESTART IDENTITY"})
@@ -135,32 +116,7 @@ Public Class SesionPostgres
                 Ddl(_traductor.CreaTabla(DirectCast(st, CreateTableStatement), True))
             Case TypeOf st Is CreateViewStatement
                 Ddl({_traductor.CreaVista(DirectCast(st, CreateViewStatement), True)})
-            Case TypeOf st Is CreateIndexStatement
-                Ddl({_traductor.CreaIndice(DirectCast(st, CreateIndexStatement))})
-            Case TypeOf st Is AlterTableAddTableElementStatement
-                Ddl(_traductor.AlteraTabla(DirectCast(st, AlterTableAddTableElementStatement), True))
-            Case TypeOf st Is DropTableStatement, TypeOf st Is DropViewStatement
-                Dim d = DirectCast(st, DropObjectsStatement)
-                Dim nombres As New List(Of String)
-                For Each o In d.Objects
-                    nombres.Add(TraductorTsql.NombreTabla(o))
-                    If Not d.IsIfExists Then Continue For
-                Next
-                Dim clase = If(TypeOf st Is DropTableStatement, "TABLE", "VIEW")
-                Ddl({"DROP " & clase & If(d.IsIfExists, " IF EXISTS ", " ") & String.Join(", ", nombres)})
-                For Each o In d.Objects
-                    _esquema.Tablas.Remove(o.BaseIdentifier.Value)
-                Next
-            Case TypeOf st Is BeginTransactionStatement
-                IniciaTransaccion()
-            Case TypeOf st Is CommitTransactionStatement
-                ConfirmaTransaccion()
-            Case TypeOf st Is RollbackTransactionStatement
-                DeshaceTransaccion()
-            Case TypeOf st Is AlterTableConstraintModificationStatement, TypeOf st Is UseStatement,
-                 TypeOf st Is PrintStatement, TypeOf st Is CreateDatabaseStatement
-                ' Nothing to do on PostgreSQL.
-            Case st.GetType().Name.Contains("Set")
+            Case st.GetType().Name.Contains("Set") AndAlso Not TypeOf st Is SetVariableStatement
                 ' SET NOCOUNT, ANSI_NULLS, QUOTED_IDENTIFIER, DATEFORMAT, TEXTSIZE, IDENTITY_INSERT...: accepted as no-ops.
             Case Else
                 Throw New ErrorSql("The stand-in does not support the statement " & st.GetType().Name & ".")
@@ -209,15 +165,13 @@ Public Class SesionPostgres
             Dim texto = _traductor.Consulta(q, False)
             Dim filas = 0
             Dim ultima As Object() = Nothing
-            PuntoDeGuardado(Sub()
-                                Using cmd = Comando(texto), r = cmd.ExecuteReader()
-                                    While r.Read()
-                                        filas += 1
-                                        ultima = New Object(r.FieldCount - 1) {}
-                                        r.GetValues(ultima)
-                                    End While
-                                End Using
-                            End Sub)
+            Using cmd = Comando(texto), r = cmd.ExecuteReader()
+                While r.Read()
+                    filas += 1
+                    ultima = New Object(r.FieldCount - 1) {}
+                    r.GetValues(ultima)
+                End While
+            End Using
             If ultima IsNot Nothing Then
                 For i = 0 To destinos.Count - 1
                     destinos(i).Valor = Valor(ultima(i), destinos(i).TipoTsql)
@@ -230,7 +184,7 @@ Public Class SesionPostgres
         Dim sql = _traductor.Consulta(s.QueryExpression, True)
         Dim origenes = _traductor.Origenes(s.QueryExpression)
         Dim resultado As ResultadoSql = Nothing
-        PuntoDeGuardado(Sub() resultado = Lee(sql, origenes))
+        resultado = Lee(sql, origenes)
         _filas = resultado.Filas.Count
         _resultados.Add(resultado)
     End Sub
@@ -241,86 +195,59 @@ Public Class SesionPostgres
         Dim texto = _traductor.Inserta(i, tabla, explicita)
         Dim identidad = If(tabla Is Nothing, Nothing, tabla.ColumnaIdentidad())
         Dim filas = 0
-        PuntoDeGuardado(Sub()
-                            If identidad Is Nothing Then
-                                Using cmd = Comando(texto)
-                                    filas = cmd.ExecuteNonQuery()
-                                End Using
-                            Else
-                                Using cmd = Comando(texto), r = cmd.ExecuteReader()
-                                    While r.Read()
-                                        filas += 1
-                                        _identidad = Convert.ToDecimal(r.GetValue(0))
-                                    End While
-                                End Using
-                                If explicita Then
-                                    ' Keep the identity going after rows inserted with explicit keys.
-                                    Dim t = """" & tabla.Nombre.ToLowerInvariant() & """"
-                                    Dim c = """" & identidad.Nombre.ToLowerInvariant() & """"
-                                    Using cmd = Comando("SELECT setval(pg_get_serial_sequence('" & t.Replace("'", "''") & "', '" & identidad.Nombre.ToLowerInvariant() & "'), COALESCE((SELECT MAX(" & c & ") FROM " & t & "), 0) + 1, false)")
-                                        cmd.ExecuteScalar()
-                                    End Using
-                                End If
-                            End If
-                        End Sub)
+        If identidad Is Nothing Then
+            Using cmd = Comando(texto)
+                filas = cmd.ExecuteNonQuery()
+            End Using
+        Else
+            Using cmd = Comando(texto), r = cmd.ExecuteReader()
+                While r.Read()
+                    filas += 1
+                    _identidad = Convert.ToDecimal(r.GetValue(0))
+                End While
+            End Using
+            If explicita Then
+                ' Keep the identity going after rows inserted with explicit keys.
+                Dim t = """" & tabla.Nombre.ToLowerInvariant() & """"
+                Dim c = """" & identidad.Nombre.ToLowerInvariant() & """"
+                Using cmd = Comando("SELECT setval(pg_get_serial_sequence('" & t.Replace("'", "''") & "', '" & identidad.Nombre.ToLowerInvariant() & "'), COALESCE((SELECT MAX(" & c & ") FROM " & t & "), 0) + 1, false)")
+                    cmd.ExecuteScalar()
+                End Using
+            End If
+        End If
         _filas = filas
         _resultados.Add(New ResultadoSql() With {.FilasAfectadas = filas})
     End Sub
 
     Private Sub Cuenta(texto As String)
         Dim filas = 0
-        PuntoDeGuardado(Sub()
-                            Using cmd = Comando(texto)
-                                filas = cmd.ExecuteNonQuery()
-                            End Using
-                        End Sub)
+        Using cmd = Comando(texto)
+            filas = cmd.ExecuteNonQuery()
+        End Using
         _filas = filas
         _resultados.Add(New ResultadoSql() With {.FilasAfectadas = filas})
     End Sub
 
     Private Sub Ddl(sentencias As IEnumerable(Of String))
-        PuntoDeGuardado(Sub()
-                            For Each texto In sentencias
-                                Using cmd = Comando(texto)
-                                    cmd.ExecuteNonQuery()
-                                End Using
-                            Next
-                        End Sub)
+        For Each texto In sentencias
+            Using cmd = Comando(texto)
+                cmd.ExecuteNonQuery()
+            End Using
+        Next
         _resultados.Add(New ResultadoSql())
     End Sub
 
     ' ---------------------------------------------------------------- PostgreSQL
 
-    Private Shared ReadOnly Traza As Boolean = Environment.GetEnvironmentVariable("TSQL_TRAZA") = "1"
-
     Private Function Comando(texto As String) As NpgsqlCommand
-        If Traza Then Console.Error.WriteLine("[pg] " & texto)
-        Return New NpgsqlCommand(texto, _con, _tx) With {.CommandTimeout = 0}
+        Return New NpgsqlCommand(texto, _con) With {.CommandTimeout = 0}
     End Function
-
-    ''' <summary>Inside a transaction a failed statement must not doom it (as on SQL Server): a savepoint around each.</summary>
-    Private Sub PuntoDeGuardado(accion As Action)
-        If _tx Is Nothing Then
-            accion()
-            Return
-        End If
-        _tx.Save("tsql_sentencia")
-        Try
-            accion()
-            _tx.Release("tsql_sentencia")
-        Catch
-            _tx.Rollback("tsql_sentencia")
-            Throw
-        End Try
-    End Sub
 
     Private Function Escalar(texto As String) As Object
         Dim valor As Object = Nothing
-        PuntoDeGuardado(Sub()
-                            Using cmd = Comando(texto)
-                                valor = cmd.ExecuteScalar()
-                            End Using
-                        End Sub)
+        Using cmd = Comando(texto)
+            valor = cmd.ExecuteScalar()
+        End Using
         Return valor
     End Function
 
@@ -402,16 +329,12 @@ Public Class SesionPostgres
                 End If
             Case tipoNet Is GetType(Double)
                 col.Tipo = TipoSql.Float
-            Case tipoNet Is GetType(Single)
-                col.Tipo = TipoSql.Real
             Case tipoNet Is GetType(DateTime)
                 col.Tipo = TipoSql.DateTime
             Case tipoNet Is GetType(Boolean)
                 col.Tipo = TipoSql.Bit
             Case tipoNet Is GetType(Byte())
                 col.Tipo = TipoSql.VarBinary
-            Case tipoNet Is GetType(Guid)
-                col.Tipo = TipoSql.UniqueIdentifier
             Case tipoNet Is GetType(String)
                 col.Tipo = TipoSql.NVarChar
             Case Else
@@ -475,10 +398,8 @@ Public Class SesionPostgres
             Case TipoSql.Money : Return "numeric(19,4)"
             Case TipoSql.Decimal : Return "numeric"
             Case TipoSql.Float : Return "double precision"
-            Case TipoSql.Real : Return "real"
             Case TipoSql.DateTime : Return "timestamp(3)"
             Case TipoSql.VarBinary : Return "bytea"
-            Case TipoSql.UniqueIdentifier : Return "uuid"
         End Select
         Return "citext"
     End Function
@@ -494,11 +415,9 @@ Public Class SesionPostgres
                 texto = If(CBool(v), "1", "0")
             Case TypeOf v Is DateTime
                 Return "CAST('" & CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' AS timestamp(3))"
-            Case TypeOf v Is Guid
-                Return "CAST('" & v.ToString() & "' AS uuid)"
             Case TypeOf v Is Byte()
                 Return "CAST('\x" & Convert.ToHexString(DirectCast(v, Byte())) & "' AS bytea)"
-            Case TypeOf v Is Double OrElse TypeOf v Is Single
+            Case TypeOf v Is Double
                 Dim d = Convert.ToDouble(v)
                 If Double.IsNaN(d) OrElse Double.IsInfinity(d) Then Return "CAST('" & d.ToString(CultureInfo.InvariantCulture) & "' AS double precision)"
                 texto = d.ToString("R", CultureInfo.InvariantCulture)
@@ -512,33 +431,7 @@ Public Class SesionPostgres
         Return texto
     End Function
 
-    ' ---------------------------------------------------------------- transactions
-
-    Public Sub IniciaTransaccion() Implements ISesionSql.IniciaTransaccion
-        If _tx Is Nothing Then _tx = _con.BeginTransaction(System.Data.IsolationLevel.ReadCommitted)
-    End Sub
-
-    Public Sub ConfirmaTransaccion() Implements ISesionSql.ConfirmaTransaccion
-        If _tx IsNot Nothing Then
-            _tx.Commit()
-            _tx.Dispose()
-            _tx = Nothing
-        End If
-    End Sub
-
-    Public Sub DeshaceTransaccion() Implements ISesionSql.DeshaceTransaccion
-        If _tx IsNot Nothing Then
-            _tx.Rollback()
-            _tx.Dispose()
-            _tx = Nothing
-        End If
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            DeshaceTransaccion()
-        Catch
-        End Try
         _con.Dispose()
     End Sub
 End Class

@@ -913,20 +913,18 @@ Public Class TraductorTsql
             partes.Add(DefineColumna(col, tabla, minutos))
         Next
         For Each r In c.Definition.TableConstraints
-            Dim texto = Restriccion(r, tabla)
-            If texto IsNot Nothing Then partes.Add(texto)
+            Dim u = TryCast(r, UniqueConstraintDefinition)
+            If u Is Nothing OrElse Not u.IsPrimaryKey Then Continue For
+            Dim cols As New List(Of String)
+            For Each col In u.Columns
+                Dim id = col.Column.MultiPartIdentifier.Identifiers(col.Column.MultiPartIdentifier.Count - 1)
+                cols.Add(Nombre(id))
+                tabla.ClavePrimaria.Add(id.Value)
+            Next
+            partes.Add("PRIMARY KEY (" & String.Join(", ", cols) & ")")
         Next
         Dim sentencias As New List(Of String)
         sentencias.Add("CREATE TABLE " & nombreT & " (" & String.Join(", ", partes) & ")")
-        If c.Definition.Indexes IsNot Nothing Then
-            For Each ix In c.Definition.Indexes
-                Dim cols As New List(Of String)
-                For Each ic In ix.Columns
-                    cols.Add(Columna(ic.Column))
-                Next
-                sentencias.Add("CREATE " & If(ix.Unique, "UNIQUE ", "") & "INDEX """ & (tabla.Nombre & "_" & ix.Name.Value).ToLowerInvariant() & """ ON " & nombreT & " (" & String.Join(", ", cols) & ")")
-            Next
-        End If
         sentencias.AddRange(Redondeo(tabla.Nombre, minutos))
         If registra Then _esquema.Tablas(tabla.Nombre) = tabla
         Return sentencias
@@ -969,19 +967,9 @@ Public Class TraductorTsql
             Select Case True
                 Case TypeOf r Is NullableConstraintDefinition
                     sb.Append(If(DirectCast(r, NullableConstraintDefinition).Nullable, " NULL", " NOT NULL"))
-                Case TypeOf r Is UniqueConstraintDefinition
-                    If DirectCast(r, UniqueConstraintDefinition).IsPrimaryKey Then
-                        sb.Append(" PRIMARY KEY")
-                        tabla.ClavePrimaria.Add(ct.Nombre)
-                    Else
-                        sb.Append(" UNIQUE")
-                    End If
-                Case TypeOf r Is CheckConstraintDefinition
-                    sb.Append(" CHECK ").Append("(").Append(Bool(DirectCast(r, CheckConstraintDefinition).CheckCondition)).Append(")")
-                Case TypeOf r Is ForeignKeyConstraintDefinition
-                    Dim f = DirectCast(r, ForeignKeyConstraintDefinition)
-                    sb.Append(" REFERENCES ").Append(NombreTabla(f.ReferenceTableName))
-                    If f.ReferencedTableColumns.Count > 0 Then sb.Append(" (").Append(Identificadores(f.ReferencedTableColumns)).Append(")")
+                Case TypeOf r Is UniqueConstraintDefinition AndAlso DirectCast(r, UniqueConstraintDefinition).IsPrimaryKey
+                    sb.Append(" PRIMARY KEY")
+                    tabla.ClavePrimaria.Add(ct.Nombre)
                 Case TypeOf r Is DefaultConstraintDefinition
                     sb.Append(" DEFAULT ").Append(Expr(DirectCast(r, DefaultConstraintDefinition).Expression))
             End Select
@@ -995,54 +983,6 @@ Public Class TraductorTsql
             partes.Add(Nombre(i))
         Next
         Return String.Join(", ", partes)
-    End Function
-
-    ''' <summary>A table constraint (Nothing for a DEFAULT ... FOR, which ALTER TABLE handles).</summary>
-    Private Function Restriccion(r As ConstraintDefinition, tabla As TablaTsql) As String
-        Select Case True
-            Case TypeOf r Is UniqueConstraintDefinition
-                Dim u = DirectCast(r, UniqueConstraintDefinition)
-                Dim cols As New List(Of String)
-                For Each c In u.Columns
-                    Dim id = c.Column.MultiPartIdentifier.Identifiers(c.Column.MultiPartIdentifier.Count - 1)
-                    cols.Add(Nombre(id))
-                    If u.IsPrimaryKey AndAlso tabla IsNot Nothing Then tabla.ClavePrimaria.Add(id.Value)
-                Next
-                Return If(u.IsPrimaryKey, "PRIMARY KEY (", "UNIQUE (") & String.Join(", ", cols) & ")"
-            Case TypeOf r Is ForeignKeyConstraintDefinition
-                Dim f = DirectCast(r, ForeignKeyConstraintDefinition)
-                Dim texto = "FOREIGN KEY (" & Identificadores(f.Columns) & ") REFERENCES " & NombreTabla(f.ReferenceTableName)
-                If f.ReferencedTableColumns.Count > 0 Then texto &= " (" & Identificadores(f.ReferencedTableColumns) & ")"
-                Return texto
-            Case TypeOf r Is CheckConstraintDefinition
-                Return "CHECK (" & Bool(DirectCast(r, CheckConstraintDefinition).CheckCondition) & ")"
-        End Select
-        Return Nothing
-    End Function
-
-    Public Function AlteraTabla(a As AlterTableAddTableElementStatement, registra As Boolean) As List(Of String)
-        Dim nombreT = NombreTabla(a.SchemaObjectName)
-        Dim tabla = _esquema.Tabla(a.SchemaObjectName.BaseIdentifier.Value)
-        If tabla Is Nothing Then tabla = New TablaTsql() With {.Nombre = a.SchemaObjectName.BaseIdentifier.Value}
-        Dim sentencias As New List(Of String)
-        Dim minutos As New List(Of String)
-        If a.Definition.ColumnDefinitions IsNot Nothing Then
-            For Each col In a.Definition.ColumnDefinitions
-                Dim copia = If(registra, tabla, New TablaTsql())
-                sentencias.Add("ALTER TABLE " & nombreT & " ADD COLUMN " & DefineColumna(col, copia, minutos))
-            Next
-        End If
-        For Each r In a.Definition.TableConstraints
-            Dim d = TryCast(r, DefaultConstraintDefinition)
-            If d IsNot Nothing Then
-                sentencias.Add("ALTER TABLE " & nombreT & " ALTER COLUMN " & Nombre(d.Column) & " SET DEFAULT " & Expr(d.Expression))
-            Else
-                Dim texto = Restriccion(r, If(registra, tabla, Nothing))
-                If texto IsNot Nothing Then sentencias.Add("ALTER TABLE " & nombreT & " ADD " & texto)
-            End If
-        Next
-        sentencias.AddRange(Redondeo(tabla.Nombre, minutos))
-        Return sentencias
     End Function
 
     Public Function CreaVista(v As CreateViewStatement, registra As Boolean) As String
@@ -1063,13 +1003,5 @@ Public Class TraductorTsql
             End If
         End If
         Return texto
-    End Function
-
-    Public Function CreaIndice(c As CreateIndexStatement) As String
-        Dim cols As New List(Of String)
-        For Each ic In c.Columns
-            cols.Add(Columna(ic.Column))
-        Next
-        Return "CREATE " & If(c.Unique, "UNIQUE ", "") & "INDEX """ & (c.OnName.BaseIdentifier.Value & "_" & c.Name.Value).ToLowerInvariant() & """ ON " & NombreTabla(c.OnName) & " (" & String.Join(", ", cols) & ")"
     End Function
 End Class

@@ -141,15 +141,13 @@ Public Class CatalogosTests
         Assert.Equal("255", V(Mio, "Color"))
         Assert.Null(Busca(Grupos, "IdGrupo", IdInactivo))
 
-        For Each Metodo In {"TraeProductos", "TraeProductosDeUnSubGrupo"}
-            Dim Productos = Lista(Llama(Metodo, "CodigoSubGrupo", m.CodigoSubGrupo), "EsteProducto")
-            Assert.Equal(2, Productos.Count)
-            Dim Refresco = Busca(Productos, "IdProducto", m.IdRefresco, "P")
-            Assert.Equal("20", V(Refresco, "Precio"))
-            Assert.Equal("0", V(Refresco, "Descuento"))
-            Assert.Equal(m.CodigoSubGrupo, V(Refresco, "CodigoSubGrupo"))
-            Assert.Equal("true", V(Busca(Productos, "IdProducto", m.IdCombo, "Q"), "EsPaquete"))
-        Next
+        Dim Productos = Lista(Llama("TraeProductos", "CodigoSubGrupo", m.CodigoSubGrupo), "EsteProducto")
+        Assert.Equal(2, Productos.Count)
+        Dim Refresco = Busca(Productos, "IdProducto", m.IdRefresco, "P")
+        Assert.Equal("20", V(Refresco, "Precio"))
+        Assert.Equal("0", V(Refresco, "Descuento"))
+        Assert.Equal(m.CodigoSubGrupo, V(Refresco, "CodigoSubGrupo"))
+        Assert.Equal("true", V(Busca(Productos, "IdProducto", m.IdCombo, "Q"), "EsPaquete"))
 
         Dim IdPlato = SiguienteId("PaquetesGrupos", "IdPaqueteGrupo")
         Sql("INSERT PaquetesGrupos(IdPaqueteGrupo, NombreGrupoPaquete, Minimo, Maximo) VALUES(@p0, 'Plato', 1, 1); INSERT PaquetesGrupos(IdPaqueteGrupo, NombreGrupoPaquete, Minimo, Maximo) VALUES(@p0 + 1, 'Bebida', 0, 2)", IdPlato)

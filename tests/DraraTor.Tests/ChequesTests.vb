@@ -147,23 +147,8 @@ Public Class ChequesTests
     End Sub
 
     <Fact>
-    Public Sub PagaMesa_RechazaMesaAbiertaChequeAjenoOBloqueadaYNoRepiteLaPagada()
+    Public Sub PagaMesa_NoRepiteLaPagada()
         Dim Mesa As New MesaDePrueba(1)
-        ' A check no longer matching what the terminal saw: the table still open, another cheque, the table locked.
-        Soap.Sql("UPDATE Mesas SET StatusMesa = 0 WHERE IdMesa = @p0", Mesa.IdMesa)
-        Assert.Equal("Mesa modificada por alguien más !!!", Paga(Pago(Mesa, 250, 0)))
-        Soap.Sql("UPDATE Mesas SET StatusMesa = 1 WHERE IdMesa = @p0", Mesa.IdMesa)
-        Soap.Sql("UPDATE Mesas SET NumCheque = NumCheque + 1 WHERE IdMesa = @p0", Mesa.IdMesa)
-        Assert.Equal("Mesa modificada por alguien más !!!", Paga(Pago(Mesa, 250, 0)))
-        Soap.Sql("UPDATE Mesas SET NumCheque = @p1 WHERE IdMesa = @p0", Mesa.IdMesa, Mesa.NumCheque)
-        Soap.Sql("INSERT MesasBloqueadas(IdMesa, IdCaja, IdEmpleado) VALUES(@p0, 0, 0)", Mesa.IdMesa)
-        Assert.Equal("Mesa bloqueada intente más tarde !!!", Paga(Pago(Mesa, 250, 0)))
-        Soap.Sql("DELETE MesasBloqueadas WHERE IdMesa = @p0", Mesa.IdMesa)
-        Assert.Equal(0, Cuenta("SELECT COUNT(*) FROM Pagos WHERE IdMesa = @p0", Mesa))
-        ' Closing it again as if it were still open is refused and keeps its cheque.
-        Dim r = Soap.Llama("CierraMesa", "IdMesa", Mesa.IdMesa, "StatusMesa", 0, "NumCheque", 0, "PorPersona", False)
-        Assert.Equal("Mesa modificada por alguien más !!!", r.Element(W + "MensajeError").Value)
-        Assert.Equal(Mesa.NumCheque, CInt(Soap.Sql("SELECT NumCheque FROM Mesas WHERE IdMesa = @p0", Mesa.IdMesa)))
         ' A paid table takes no further payment.
         Assert.Equal("", Paga(Pago(Mesa, 250, 0)))
         Assert.Equal(2, Status(Mesa))

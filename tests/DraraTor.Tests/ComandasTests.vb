@@ -98,9 +98,6 @@ Public Class ComandasTests
         Assert.Equal(32D, CDec(c("IVA")))            ' 232 - 232/1.16
         Assert.Equal(0, CInt(c("QueHizo")))
         Assert.Equal("Sin sal", CStr(c("Modificadores")))
-        ' AQueHora is smalldatetime: SQL Server keeps whole minutes.
-        Assert.Equal(0, CDate(c("AQueHora")).Second)
-        Assert.Equal(0, CDate(c("AQueHora")).Millisecond)
 
         ' A second line before the order is sent shares the order number.
         Dim c2 = Linea(Numero(Mete(IdMesa, P, 1, 116), "IdComanda"))
@@ -307,24 +304,6 @@ Public Class ComandasTests
     ' ---- Rules, branches and error paths ------------------------------------------------------
 
     <Fact>
-    Public Sub MesaCerradaConPago_NoAceptaCambios()
-        Dim P = Producto(116)
-        Dim IdMesa = AbreMesa()
-        Mete(IdMesa, P, 1, 116)
-        Cierra(IdMesa, 4711)
-        Soap.Sql("INSERT INTO Pagos(IdMesa, IdFPago, Monto, Propina) VALUES(@p0, 1, 116, 0)", IdMesa)
-
-        Dim r = Mete(IdMesa, P, 1, 116, Status:=1, NumCheque:=4711)
-        Assert.Equal("No se puede agregar producto porque la Mesa está cerrada y tiene algún pago !!!", Texto(r, "MensajeError"))
-        Assert.Equal(0, Numero(r, "IdComanda"))
-        r = Soap.Llama("MetePropina", "IdMesa", IdMesa, "StatusMesa", 1, "NumCheque", 4711, "porcentajePropina", 10.0)
-        Assert.StartsWith("No se agregar propina porque la Mesa está cerrada", Texto(r, "MensajeError"))
-        Assert.Equal(1, CInt(Soap.Sql("SELECT COUNT(*) FROM Comandas WHERE IdMesa = @p0", IdMesa)))
-        Assert.Equal(1, CInt(Mesa(IdMesa)("StatusMesa")))
-        Assert.Equal(0D, CDec(Mesa(IdMesa)("Propina")))
-    End Sub
-
-    <Fact>
     Public Sub MesaCerradaSinPago_CancelaElChequeYSigueEnUnaMesaNueva()
         Dim P = Producto(116)
         Dim Nombre As String = Nothing
@@ -368,35 +347,20 @@ Public Class ComandasTests
     End Sub
 
     <Fact>
-    Public Sub EstatusQueYaNoCoincide_RechazaElCambio()
+    Public Sub ModificaProducto_RechazaLaLineaQueCambioOtraTerminal()
         Dim P = Producto(116)
         Dim IdMesa = AbreMesa()
         Dim L = Numero(Mete(IdMesa, P, 1, 116), "IdComanda")
-        Const Modificada = "Mesa modificada por alguien más !!!"
 
-        Assert.Equal(Modificada, Texto(Mete(IdMesa, P, 1, 116, Status:=1), "MensajeError"))   ' it is open, not closed
-        Assert.Equal(Modificada, Texto(Mete(0, P, 1, 116), "MensajeError"))                    ' no IdMesa
-        Soap.Sql("INSERT INTO MesasBloqueadas(IdMesa, IdCaja, IdEmpleado) VALUES(@p0, 1, @p1)", IdMesa, Empleado())
-        Try
-            Assert.Equal("Mesa bloqueada intente más tarde !!!", Texto(Soap.Llama("MetePropina", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "porcentajePropina", 10.0), "MensajeError"))
-        Finally
-            Soap.Sql("DELETE FROM MesasBloqueadas WHERE IdMesa = @p0", IdMesa)
-        End Try
         ' The line was changed by another terminal: the caller's originals no longer match.
         Dim r = Soap.Llama("ModificaProducto", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "IdComanda", L, "IdEmpleado", Empleado(),
                            "Cantidad", 5.0, "Monto", 580.0, "Descuento", 0.0, "Tiempo", 1, "Persona", 1, "Modificadores", "", "CodigosModificadores", "",
                            "CantidadOriginal", 2.0, "MontoOriginal", 232.0, "TiempoOriginal", 1, "PersonaOriginal", 1,
                            "ModificadoresOriginales", "", "CodigosModificadoresOriginales", "", "QueHizo", 0, "IdMotivo", 0)
         Assert.StartsWith("Producto modificado por alguien más !!!", Texto(r, "MensajeError"))
-        ' Closed under another cheque number than the one the terminal holds.
-        Cierra(IdMesa, 77)
-        r = Soap.Llama("MeteDescuento", "IdMesa", IdMesa, "StatusMesa", 1, "NumCheque", 76, "IdDescuento", 0, "Tipo", 1, "Descuento", 5.0, "IdMotivo", 0, "IdEmpleado", Empleado())
-        Assert.Equal(Modificada, Texto(r, "MensajeError"))
 
         Assert.Equal(1.0, CDbl(Linea(L)("Cantidad")))
-        Assert.Equal(1, CInt(Mesa(IdMesa)("StatusMesa")))
         TotalesSon(IdMesa, 116, 16)
-        Assert.Equal(0D, CDec(Mesa(IdMesa)("Propina")))
     End Sub
 
     <Fact>

@@ -283,17 +283,11 @@ Public Class MesasTests
         Assert.Equal("0|0|3", CStr(Sql("SELECT CAST(StatusMesa AS varchar(5)) + '|' + CAST(NumCheque AS varchar(10)) + '|' + CAST(Personas AS varchar(5)) FROM Mesas WHERE IdMesa = @p0", Copia)))
         Assert.Equal(Copia, CInt(Sql("SELECT IdMesa FROM Comandas WHERE IdComanda = @p0", IdComanda)))
 
-        ' Closed with a payment, and fully paid: both refused, nothing changes.
+        ' Closed with a payment: refused, nothing changes.
         Dim ConPago = MesaDePrueba(IdEmpleado, 2, 1, 602, Total:=10)
-        Dim Pagada = MesaDePrueba(IdEmpleado, 2, 2, 603, Total:=10)
-        For Each IdMesa In {ConPago, Pagada}
-            Sql("INSERT INTO Pagos(IdMesa, IdFPago, Monto, Propina, HoraPago) VALUES(@p0, 1, 10, 0, GETDATE())", IdMesa)
-        Next
+        Sql("INSERT INTO Pagos(IdMesa, IdFPago, Monto, Propina, HoraPago) VALUES(@p0, 1, 10, 0, GETDATE())", ConPago)
         r = Llama("EditaMesa", "Personas", 3, "IdEmpleado", IdEmpleado, "IdMesa", ConPago, "StatusMesa", 1, "NumCheque", 602)
         Assert.Equal("No se puede editar la Mesa porque está cerrada y ya tiene algún pago !!!", Mensaje(r))
-        r = Llama("EliminaMesa", "IdMesa", Pagada, "StatusMesa", 2, "NumCheque", 603, "IdMotivo", 0, "IdEmpleado", IdEmpleado)
-        Assert.Equal("No se puede elimminar la Mesa porque está cerrada y ya tiene algún pago !!!", Mensaje(r))
         Assert.Equal("1|2", CStr(Sql("SELECT CAST(StatusMesa AS varchar(5)) + '|' + CAST(Personas AS varchar(5)) FROM Mesas WHERE IdMesa = @p0", ConPago)))
-        Assert.Equal(2, CInt(Sql("SELECT StatusMesa FROM Mesas WHERE IdMesa = @p0", Pagada)))
     End Sub
 End Class

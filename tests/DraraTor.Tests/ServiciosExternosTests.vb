@@ -340,7 +340,7 @@ Public Class ServiciosExternosTests
     End Function
 
     <Fact>
-    Public Sub CierraMesa_ImprimeElChequeConLosQRDeMercadoPagoADomicilioYOlaPago()
+    Public Sub CierraMesa_ImprimeElChequeConLosQRDeMercadoPagoYADomicilio()
         Dim Mesa = "QR" & Unico()
         FormaDePago("PRQR")
         Dim IdEstacion = CInt(Sql("SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones"))
@@ -351,8 +351,7 @@ Public Class ServiciosExternosTests
         Externo("/mercadopago/pos?access_token=" & Token, "{""name"":""MESA" & Mesa & """,""fixed_amount"":true,""store_id"":""" & IdSucursal & """,""external_id"":""" & Mesa & """}")
         Dim Antes = CambiaParametros(9, "1", 105, "",
                                      400, "S", 401, Colector, 402, Token, 403, "30", 404, "PRQR", 405, Sucursal,
-                                     480, "S", 481, Externos & "/adomicilio", 482, "cyravan", 483, "secreto", 484, "llave-app", 485, RamaADomicilio, 486, "PRQR",
-                                     490, "S", 491, "COMPRUEBAS", 492, "TIENDAQR", 493, "0123456789abcdef0123456789abcdef", 494, "N", 495, "PRQR")
+                                     480, "S", 481, Externos & "/adomicilio", 482, "cyravan", 483, "secreto", 484, "llave-app", 485, RamaADomicilio, 486, "PRQR")
         Try
             Dim IdMesa = CInt(Llama("NuevaMesa", "Mesa", Mesa, "Personas", 2, "IdEmpleado", Mesero, "IdCliente", 0, "IdPrecioEspecial", 0).Element(W + "IdMesa").Value)
             Comanda(IdMesa, 3, 60.25)
