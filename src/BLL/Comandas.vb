@@ -974,6 +974,8 @@ Public Class Comandas
                             If conn.State = ConnectionState.Open Then
                                 conn.Close()
                             End If
+                            myReportDocument.Close()
+                            myReport2DocumentMaestra.Close()
                             Return EstaRespuesta
                         End If
                     End If
@@ -988,6 +990,8 @@ Public Class Comandas
             If conn.State = ConnectionState.Open Then
                 conn.Close()
             End If
+            myReportDocument.Close()
+            myReport2DocumentMaestra.Close()
             Return EstaRespuesta
         End Try
 
@@ -1038,6 +1042,8 @@ Public Class Comandas
                                     If conn.State = ConnectionState.Open Then
                                         conn.Close()
                                     End If
+                                    conn2.Close()
+                                    myReport2DocumentMaestra.Close()
                                     Return EstaRespuesta
                                 End If
                             Next
@@ -1051,6 +1057,8 @@ Public Class Comandas
                 If conn.State = ConnectionState.Open Then
                     conn.Close()
                 End If
+                conn2.Close()
+                myReport2DocumentMaestra.Close()
                 Return EstaRespuesta
             End Try
         End If
@@ -1092,6 +1100,8 @@ Public Class Comandas
                                     If conn.State = ConnectionState.Open Then
                                         conn.Close()
                                     End If
+                                    conn2.Close()
+                                    myReport2DocumentMaestra.Close()
                                     Return EstaRespuesta
                                 End If
                             Next
@@ -1105,6 +1115,8 @@ Public Class Comandas
                 If conn.State = ConnectionState.Open Then
                     conn.Close()
                 End If
+                conn2.Close()
+                myReport2DocumentMaestra.Close()
                 Return EstaRespuesta
             End Try
         End If
@@ -1885,7 +1897,7 @@ Public Class Comandas
         ' characters of Mesa, a dot and the person as two digits. Example: Mesa "Terraza12" with
         ' person 3 gives "Terraza.03", and person 123 gives "Terraza.23". Moved rows become
         ' Persona 1. The new table's Total, Descuento, IVA and IEPS are summed from them, its
-        ' IdDescuento is 0, and the original's Personas is recounted from the rows that remain.
+        ' IdDescuento and Propina are 0, and the original's Personas is recounted from the rows that remain.
         cmd1.CommandText = "DECLARE @NuevoId int; " & _
                             "IF ((SELECT COUNT(*) FROM Comandas WHERE IdMesa = " & EsteIdMesa & " AND Persona = " & CualPersona & ") > 0) BEGIN " & _
                             "INSERT Mesas(NumCheque, FechaDelDia, Mesa, FechaHora, Personas, IdEmpleado, " & vbCrLf & _
@@ -1899,7 +1911,7 @@ Public Class Comandas
                             "UPDATE Comandas SET IdMesa = @NuevoId, Persona = 1 WHERE IdMesa = " & EsteIdMesa & _
                             " AND Persona = " & CualPersona & "; " & _
                             "UPDATE Mesas SET Total = (SELECT SUM(Monto) FROM Comandas WHERE IdMesa = @NuevoId), " & _
-                            "Descuento = (SELECT SUM(Descuento) FROM Comandas WHERE IdMesa = @NuevoId), IdDescuento = 0, " & _
+                            "Descuento = (SELECT SUM(Descuento) FROM Comandas WHERE IdMesa = @NuevoId), IdDescuento = 0, Propina = 0, " & _
                             "IVA = (SELECT SUM(IVA) FROM Comandas WHERE IdMesa = @NuevoId), " & _
                             "IEPS = (SELECT SUM(IEPS) FROM Comandas WHERE IdMesa = @NuevoId) " & _
                             "WHERE IdMesa = @NuevoId; " & _

@@ -127,6 +127,7 @@ Public Class Mesas
         EstaMesa.IdCliente = IdCliente
         EstaMesa.InfoCliente = InfoCliente
         EstaMesa.IdDescuento = IdDescuento
+        EstaMesa.IdPrecioEspecial = IdPrecioEspecial
     End Sub
 
     ''' <summary>
@@ -1801,6 +1802,8 @@ Public Class Mesas
                     Catch ex As Exception
                         LogErrores.EscribeError("Error al imprimir talón de Pago " & ex.Message, "O")
                     End Try
+                    rp.Close()
+                    rp.Dispose()
                 End If
             Next
         End If
@@ -2179,7 +2182,10 @@ Public Class Mesas
 
                     CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.HTML40, rutaarchvio)
                     If NombreImpresora = "PNG" Then
-                        Return ConvierteHTML(System.IO.File.ReadAllText(rutaarchvio), "Imagen.jpg", rp)
+                        RESULTA = ConvierteHTML(System.IO.File.ReadAllText(rutaarchvio), "Imagen.jpg", rp)
+                        rp.Close()
+                        rp.Dispose()
+                        Return RESULTA
                     End If
                 Else
                     rutaarchvio = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.pdf")
@@ -2193,6 +2199,7 @@ Public Class Mesas
                 Else
                     RESULTA = rutaarchvio
                 End If
+                leearchivo.Close()
 
                 rp.Close()
                 rp.Dispose()
@@ -2326,7 +2333,7 @@ Public Class Mesas
             elds = New dsImageReport
             imageRow = elds.Image.NewImageRow
             imageRow.Name = NombreMesa
-            imageRow.Photo = bytes
+            imageRow.Photo = contenido
             elds.Image.Rows.Add(imageRow)
 
             EsteCheque.Subreports("QRCliente").SetDataSource(elds)
@@ -3106,6 +3113,9 @@ Public Class Mesas
         ' The image is encoded as PNG whatever name archivo carries.
         objImage.Save(msi, System.Drawing.Imaging.ImageFormat.Png)
         Dim b1 As String = Convert.ToBase64String(msi.ToArray)
+        msi.Dispose()
+        objImage.Dispose()
+        laimagen.Dispose()
         Return b1
     End Function
 

@@ -190,9 +190,12 @@ Public Class ChequesTests
         Dim Formato = MesaDePrueba.CambiaParametro(303, "[NumCheque]")
         Try
             Dim Html = Cheque("ImpresionCheque", Mesa)
-            Dim Imagen = Regex.Match(Html, "data:image/png;base64,([A-Za-z0-9+/=]+)")
+            ' The QR goes on the cheque resized to 200 by 200.
+            Dim Imagen = Regex.Match(Html, "data:image/bmp;base64,([A-Za-z0-9+/=]+)")
             Assert.True(Imagen.Success)
-            Assert.Equal(Mesa.NumCheque.ToString(), MesaDePrueba.LeeQr(Convert.FromBase64String(Imagen.Groups(1).Value), ".png"))
+            Dim Bytes = Convert.FromBase64String(Imagen.Groups(1).Value)
+            Assert.Equal(200, BitConverter.ToInt32(Bytes, 18))
+            Assert.Equal(Mesa.NumCheque.ToString(), MesaDePrueba.LeeQr(Bytes, ".bmp"))
         Finally
             MesaDePrueba.CambiaParametro(400, Qr)
             MesaDePrueba.CambiaParametro(303, Formato)

@@ -246,17 +246,20 @@ Public Class ComandasTests
                            "Descuento", 20.0, "IdMotivo", Motivo(), "IdEmpleado", Empleado())
         Assert.Equal("", Texto(r, "MensajeError"))
         Soap.Sql("UPDATE Comandas SET Descuento = 5 WHERE IdMesa = @p0 AND Persona = 3", IdMesa)
+        Soap.Llama("MetePropina", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "porcentajePropina", 10.0)
 
         r = Soap.Llama("SeparaCuentas", "IdMesa", IdMesa, "StatusMesa", 0, "NumCheque", 0, "IdEmpleado", Empleado(), "CualPersona", 0)
         Assert.Equal("", Texto(r, "MensajeError"))
         For Each Caso In {(".02", 232D, 32D, 0D), (".03", 100D, 13.79D, 5D)}
-            Dim Nueva = Soap.Filas("SELECT IdMesa, Total, IVA, StatusMesa, Descuento, IdDescuento FROM Mesas WHERE Mesa = @p0", Nombre & Caso.Item1)
+            Dim Nueva = Soap.Filas("SELECT IdMesa, Total, IVA, StatusMesa, Descuento, IdDescuento, Propina FROM Mesas WHERE Mesa = @p0", Nombre & Caso.Item1)
             Assert.Equal(1, Nueva.Rows.Count)
             Assert.Equal(Caso.Item2, CDec(Nueva.Rows(0)("Total")))
             Assert.Equal(Caso.Item3, CDec(Nueva.Rows(0)("IVA")))
             ' Its discount is its lines'.
             Assert.Equal(Caso.Item4, CDec(Nueva.Rows(0)("Descuento")))
             Assert.Equal(0, CInt(Nueva.Rows(0)("IdDescuento")))
+            ' The tip stays on the original table only.
+            Assert.Equal(0D, CDec(Nueva.Rows(0)("Propina")))
             Assert.Equal(0, CInt(Nueva.Rows(0)("StatusMesa")))
             Assert.Equal(1, CInt(Soap.Sql("SELECT MIN(Persona) FROM Comandas WHERE IdMesa = @p0", Nueva.Rows(0)("IdMesa"))))
         Next
