@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Namespace BLL
 ''' <summary>
 ''' Holds one product group in Grupo. ListaDeGrupos returns a fresh list of Grupos objects, one per
-''' active row.
+''' active row of the family asked for, or of every family when none is.
 ''' </summary>
 Public Class Grupos
 
@@ -83,6 +83,10 @@ Public Class Grupos
         Cmd.Connection = Conn
         ' A row with Inactivo NULL counts as active, the same as 0.
         Cmd.CommandText = "SELECT * FROM GrupoProductos WHERE (Inactivo IS NULL OR Inactivo = 0)"
+        If EstaFamilia <> "" Then
+            Cmd.CommandText &= " AND Familia = @Familia"
+            Cmd.Parameters.AddWithValue("@Familia", EstaFamilia)
+        End If
 
         ' The list is created before the query, so a failed read still returns an empty list
         ' rather than Nothing.

@@ -134,8 +134,9 @@ Public Module LogErrores
         Try
             Dim Sw As StreamWriter = New StreamWriter(Archivo, True)
             ' Exactly eight tab-separated fields. Readers skip any line whose split count differs,
-            ' so a tab or line break inside Texto makes that line unreadable to them.
-            Sw.WriteLine(My.Application.Info.ProductName & vbTab & _Version & vbTab & My.Computer.Name & vbTab & _IdCliente & vbTab & _IdUnidad & vbTab & Now.ToString("yyyy-MM-dd HH:mm:ss.ff") & vbTab & Tipo & vbTab & Texto)
+            ' so line breaks in Texto are written as spaces; a tab inside it still makes the line
+            ' unreadable to them.
+            Sw.WriteLine(My.Application.Info.ProductName & vbTab & _Version & vbTab & My.Computer.Name & vbTab & _IdCliente & vbTab & _IdUnidad & vbTab & Now.ToString("yyyy-MM-dd HH:mm:ss.ff") & vbTab & Tipo & vbTab & Texto.Replace(vbCrLf, " ").Replace(vbLf, " "))
             Sw.Close()
         Catch ex As Exception
 
@@ -209,10 +210,11 @@ Public Module LogErrores
     End Sub
 
     ''' <summary>
-    ''' Requires both ids to be nonzero. File entries are moved into the local table first so they
-    ''' are included in the upload.
+    ''' Reads both ids from Numeros and requires them to be nonzero. File entries are moved into the
+    ''' local table first so they are included in the upload.
     ''' </summary>
     Public Sub SubeErrores()
+        LeeClienteyUnidad(_IdCliente, _IdUnidad)
         If _IdCliente = 0 Or _IdUnidad = 0 Then Exit Sub
         MueveErrores()
 

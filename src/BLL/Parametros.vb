@@ -94,7 +94,7 @@ Public Class Parametros
                 While r.Read
                     Parametro.IdParametro = CType(r("IdParametro"), Integer)
                     Parametro.NombreParametro = CType(r("NombreParametro"), String)
-                    Parametro.Valor = CType(r("Valor"), String)
+                    Parametro.Valor = If(IsDBNull(r("Valor")), "", CType(r("Valor"), String))
 
                 End While
             End If
@@ -241,7 +241,8 @@ Public Class Parametros
             End If
         Catch e As Exception
             ' Network, XML or format errors are only logged, and the list is still returned with
-            ' the flag "".
+            ' the flag "". An error answer from the server is closed here.
+            If TypeOf e Is WebException AndAlso CType(e, WebException).Response IsNot Nothing Then CType(e, WebException).Response.Close()
             LogErrores.EscribeError("Error LeeTodosLosParametros Final" & vbCrLf & e.Message, "O")
             Console.WriteLine(e.Message)
         End Try

@@ -212,10 +212,10 @@ Public Class Productos
                         If Rs2.HasRows Then
                             Do While Rs2.Read
                                 ' With one matching row, Descuento is list price minus discounted
-                                ' price, e.g. 50 - 45 = 5. With several rows, each one replaces
-                                ' the price. The last row read decides the price, and Descuento is
-                                ' measured from the price held just before it.
-                                Descuento = PrecioSinDescuento - Rs2("PrecioConDescuento")
+                                ' price, e.g. 50 - 45 = 5. With several rows, the last row read
+                                ' decides the price, and Descuento is still measured from the list
+                                ' price.
+                                Descuento = Rs("Precio") - Rs2("PrecioConDescuento")
                                 PrecioSinDescuento = Rs2("PrecioConDescuento")
                             Loop
                         End If
@@ -344,8 +344,11 @@ Public Class Productos
                     Descuento = 0
                     If Rs("Tipo") = "P" Then
                         ' Only D.Tipo = 2 discounts apply in this listing, so fixed-amount
-                        ' discounts of Tipo 1 leave these prices unchanged.
-                        Cmd2.CommandText = "SELECT P.IdProducto, NomProducto, Precio, IdGrupo, CASE WHEN D.Descuento IS NULL THEN Precio ELSE CASE WHEN Tipo = 1 THEN  Precio - Descuento ELSE Precio * (1.0 - (Descuento / 100.0)) END END as PrecioConDescuento, " _
+                        ' discounts of Tipo 1 leave these prices unchanged. They are taken off this
+                        ' row's price, which for a special price list is the list's own.
+                        Cmd2.Parameters.Clear()
+                        Cmd2.Parameters.AddWithValue("@EstePrecio", Rs("Precio"))
+                        Cmd2.CommandText = "SELECT P.IdProducto, NomProducto, Precio, IdGrupo, CASE WHEN D.Descuento IS NULL THEN @EstePrecio ELSE CASE WHEN Tipo = 1 THEN  @EstePrecio - Descuento ELSE @EstePrecio * (1.0 - (Descuento / 100.0)) END END as PrecioConDescuento, " _
                                         & " DxH.IdDescuento, DescripcionDescuento, Tipo, Descuento, " _
                                         & " HoraInicial, HoraFinal, DiasActivos, " _
                                         & " CASE WHEN IdDescuentoHorario IS NULL THEN CONVERT(bit,0) ELSE 1 END as Asignado, " _
@@ -360,7 +363,7 @@ Public Class Productos
                         Rs2 = Cmd2.ExecuteReader
                         If Rs2.HasRows Then
                             Do While Rs2.Read
-                                Descuento = PrecioSinDescuento - Rs2("PrecioConDescuento")
+                                Descuento = Rs("Precio") - Rs2("PrecioConDescuento")
                                 PrecioSinDescuento = Rs2("PrecioConDescuento")
                             Loop
                         End If
@@ -441,7 +444,10 @@ Public Class Productos
                         .IdProducto = Rs("IdProducto")
                         .NomProducto = Rs("NomProducto")
                         .Precio = Rs("Precio")
-                        .ElMasCaro = Rs("ElMasCaro")
+                        .ElMasCaro = False
+                        If Not IsDBNull(Rs("ElMasCaro")) Then
+                            .ElMasCaro = Rs("ElMasCaro")
+                        End If
                         .MinMod = 0
                         If Not IsDBNull(Rs("MinMod")) Then
                             .MinMod = Rs("MinMod")

@@ -129,8 +129,12 @@ Public Class CatalogosTests
         ' A group with only the columns the schema requires: first on the screen, every day.
         Dim IdMinimo = CInt(Sql("INSERT GrupoProductos(CodigoGrupo, NomGrupo, Familia) VALUES(@p0, @p0, 'A'); SELECT SCOPE_IDENTITY()", "M" & Sufijo))
 
+        Dim IdBebidas = Grupo("B" & Sufijo, "B")
+
+        ' The active groups of the family asked for.
         Dim Grupos = Lista(Llama("TraeGrupos", "EstaFamilia", "A"), "Grupo")
-        Assert.Equal(CInt(Sql("SELECT COUNT(*) FROM GrupoProductos WHERE Inactivo IS NULL OR Inactivo = 0")), Grupos.Count)
+        Assert.Equal(CInt(Sql("SELECT COUNT(*) FROM GrupoProductos WHERE (Inactivo IS NULL OR Inactivo = 0) AND Familia = 'A'")), Grupos.Count)
+        Assert.Null(Busca(Grupos, "IdGrupo", IdBebidas))
         Dim Minimo = Busca(Grupos, "IdGrupo", IdMinimo)
         Assert.Equal("0", V(Minimo, "OrdenEnPantalla"))
         Assert.Equal("1111111", V(Minimo, "DiasActivos"))
@@ -232,6 +236,12 @@ Public Class CatalogosTests
         ' A list id that isn't a number gives the regular prices.
         Productos = Lista(Llama("TraeProductosySubGrupos", "strIdPrecioEspecial", "x"), "EsteProducto")
         Assert.Equal("50", V(Busca(Productos, "IdProducto", m.IdSuelto, "P"), "Precio"))
+        ' A percentage discount of the product is taken off the list's price.
+        Dim IdDescuento = SiguienteId("Descuentos", "IdDescuento")
+        Sql("INSERT Descuentos(IdDescuento, CveDescuento, DescripcionDescuento, Tipo, Descuento, Inactivo) VALUES(@p0, 'D10', '10 por ciento', 2, 10, 0); " &
+            "INSERT DescuentosxHorario(IdProducto, IdDescuento, HoraInicial, HoraFinal, DiasActivos) VALUES(@p1, @p0, @p2, @p3, '1111111')", IdDescuento, m.IdSuelto, New Date(2006, 1, 1), New Date(2006, 1, 2, 23, 59, 0))
+        Dim Suelto = Busca(Lista(Llama("TraeProductosySubGrupos", "strIdPrecioEspecial", CStr(IdLista)), "EsteProducto"), "IdProducto", m.IdSuelto, "P")
+        Assert.Equal("31.95/3.55", V(Suelto, "Precio") & "/" & V(Suelto, "Descuento"))
     End Sub
 
     <Fact>
