@@ -19,7 +19,7 @@ Public Class MercadoPagoAPI
     Dim _accessToken As String = ""
     Dim sponsor_id As Integer = 0
     Dim sucursal_id As Integer = 0
-    Dim category As String = ""
+    Dim category As String = "null" ' A JSON value; no category is set for the point of sale.
 
     Sub New()
         ServicePointManager.SecurityProtocol = Tls12
@@ -207,7 +207,9 @@ Public Class MercadoPagoAPI
             If Not String.IsNullOrEmpty(url) Then
                 Using wc As WebResponse = WebRequest.Create(url.Trim).GetResponse()
                     Using s As Stream = wc.GetResponseStream()
-                        img = New Bitmap(Image.FromStream(s))
+                        Using descargada As Image = Image.FromStream(s)
+                            img = New Bitmap(descargada)
+                        End Using
                     End Using
                 End Using
             End If
@@ -268,7 +270,7 @@ Public Class MercadoPagoAPI
             End If
             If cantRead = Limit Then
                 Pagina += 1
-                urlName = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccesToken & "&offset=" & Pagina
+                urlName = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccesToken & "&offset=" & Pagina * Limit
                 resultados = EjecutaGET(urlName)
                 cantRead = 0
             End If
@@ -326,10 +328,11 @@ Public Class MercadoPagoAPI
         Dim orden As Object = EjecutaGET(urlName)
         Console.WriteLine("------------------" & orden.ToString())
 
-        If orden.count = 0 Then
+        ' The search answers {paging, results}; an error answer has no results.
+        If orden("results") Is Nothing OrElse orden("results").count = 0 Then
             Return False
         Else
-            Dim qr_id As String = orden(0)("id")
+            Dim qr_id As String = orden("results")(0)("id")
             urlName = "mpmobile/instore/qr/" & qr_id & "?access_token=" & AccesToken
             orden = EjecutaGET(urlName)
             Return orden("error") Is Nothing

@@ -54,10 +54,10 @@ Public Class OlaPago
 
         payload = "{""pos_order_id"": """ & idMesa & """," &
             """pos_store_id"": """ & posStoreId & """," &
-            """amount"": " & total.ToString & "," &
+            """amount"": " & total.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," &
             """table_name"": """ & mesa & """," &
             """employee_name"": ""Cyravan""," &
-            """printed_at"": """ & Now.ToString("yyyy-MM-ddTHH:mm:ssZ") & """}"
+            """printed_at"": """ & Now.ToUniversalTime.ToString("yyyy-MM-ddTHH:mm:ssZ") & """}"
 
         Return GetCheckoutFromPayload()
     End Function

@@ -165,6 +165,10 @@ Public Class Tr3scoClass
 
         Dim jsonResp = JsonConvert.DeserializeObject(laRes2)
 
+        If jsonResp("Response") Is Nothing Then
+            BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
+            Return tablaPagos
+        End If
 
         If jsonResp("Response")("ReturnMessage") <> "OK" Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & jsonResp("Response")("ReturnMessage"), "O")
@@ -270,6 +274,8 @@ Public Class Tr3scoClass
         web.Headers.Add("Authorization", "Basic " & b64info)
 
         texto = ""
+        ' Each call reports only its own failure.
+        ErrorADomicilio = ""
 
         Try
 

@@ -124,10 +124,10 @@ Public Class ZaviaClass
     End Function
 
     ''' <summary>
-    ''' An empty folio returns an empty string and nothing is sent.
+    ''' An empty folio returns the failure text and nothing is sent.
     ''' </summary>
     Public Function EnviaCargo(ByVal Folio As String, ByVal IdMesa As Integer, ByVal EstePago As Double, ByVal EstaPropina As Double, ByVal EsRefund As Boolean) As String
-        Dim res As String = ""
+        Dim res As String = "Error: no se pudo efectuar el Cargo a la habitación !!!"
         If Folio.Length = 0 Then
             Return res
         End If
@@ -143,7 +143,7 @@ Public Class ZaviaClass
         AComandas.FillByUnaMesa(TVendidos, IdMesa)
 
         If TVendidos.Rows.Count = 0 Then
-            Return "Hubo un problema al recuperar la Mesa"
+            Return "Error: Hubo un problema al recuperar la Mesa"
         End If
         ROrden = TVendidos.Rows(0)
 
@@ -176,7 +176,7 @@ Public Class ZaviaClass
                             ClaveAO = .Item("ABO")
                         End If
                     End If
-                    Detalle &= "{""Code"": """ & .IdProducto & """, ""Concept"": """ & ClaveAO & """, ""Description"": """ & .Modificadores & """, ""UserCode"": """", ""PosReference"": """ & ROrden.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & .Monto & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
+                    Detalle &= "{""Code"": """ & .IdProducto & """, ""Concept"": """ & ClaveAO & """, ""Description"": " & JsonConvert.ToString(.Modificadores) & ", ""UserCode"": """", ""PosReference"": """ & ROrden.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & .Monto & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
                 End With
             Next
             Parametros &= Detalle
@@ -278,6 +278,7 @@ Public Class ZaviaClass
             If ex.Response IsNot Nothing Then
                 Dim sr As StreamReader = New StreamReader(ex.Response.GetResponseStream())
                 ResultadoZavia = sr.ReadToEnd()
+                ex.Response.Close()
             Else
                 ' With no response at all, a JSON-shaped error is built so callers can show it
                 ' like a service reply.

@@ -192,6 +192,10 @@ Public Class ServiciosExternosTests
             Assert.StartsWith("Error", r.Value)
             Assert.Contains("F99999", r.Value)
             Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM Pagos WHERE IdMesa = @p0", IdMesa)))
+            ' No folio: nothing is charged, and that is an error too.
+            r = Llama("ZaviaCargoHabitacion", "FolioZavia", "", "IdMesa", IdMesa, "EstePago", 250.0, "EstaPropina", 0.0, "EsRefund", False)
+            Assert.StartsWith("Error", r.Value)
+            Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM Pagos WHERE IdMesa = @p0", IdMesa)))
 
             ' A partial payment goes as one line for the check, for the amount paid.
             r = Llama("ZaviaCargoHabitacion", "FolioZavia", Folio, "IdMesa", MesaCerrada(250), "EstePago", 100.0, "EstaPropina", 0.0, "EsRefund", False)
@@ -346,9 +350,8 @@ Public Class ServiciosExternosTests
         Dim IdEstacion = CInt(Sql("SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones"))
         Sql("INSERT INTO Estaciones(IdEstacion, Descripcion, IdCaja, ImpresoraCheques) VALUES(@p0, 'Pruebas QR', 1, @p1)", IdEstacion, MesaDePrueba.Cola)
         Sql("INSERT INTO EstacionesMesas(IdEstacion, Mesa) VALUES(@p0, @p1)", IdEstacion, Mesa)
-        ' The store and the table's point of sale exist at MercadoPago, as the installation sets them up.
-        Dim IdSucursal = Externo("/mercadopago/users/" & Colector & "/stores?access_token=" & Token, "{""name"":""" & Sucursal & """}").Element("id").Value
-        Externo("/mercadopago/pos?access_token=" & Token, "{""name"":""MESA" & Mesa & """,""fixed_amount"":true,""store_id"":""" & IdSucursal & """,""external_id"":""" & Mesa & """}")
+        ' The store exists at MercadoPago, as the installation sets it up; the table's point of sale is made by the close.
+        Externo("/mercadopago/users/" & Colector & "/stores?access_token=" & Token, "{""name"":""" & Sucursal & """}")
         Dim Antes = CambiaParametros(9, "1", 105, "",
                                      400, "S", 401, Colector, 402, Token, 403, "30", 404, "PRQR", 405, Sucursal,
                                      480, "S", 481, Externos & "/adomicilio", 482, "cyravan", 483, "secreto", 484, "llave-app", 485, RamaADomicilio, 486, "PRQR")
