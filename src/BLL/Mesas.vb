@@ -746,8 +746,8 @@ Public Class Mesas
                 cmd.CommandText = "SELECT ImpresoraCheques FROM Cajas WHERE IdCaja = " & EstaCaja
                 Try
                     esteNombreImpresora = ""
-                    Dim DBNu As Object = cmd.ExecuteScalar
-                    If Not IsDBNull(DBNu) Then esteNombreImpresora = DBNu
+                    Dim laImpresora As Object = cmd.ExecuteScalar
+                    If Not IsDBNull(laImpresora) Then esteNombreImpresora = laImpresora
                 Catch ex As Exception
                     RESULTA.MensajeError = "Error al obtener el nombre de la Impresora de Cheques" & vbCrLf & ex.Message
                     LogErrores.EscribeError(RESULTA.MensajeError, "O")
@@ -1176,8 +1176,6 @@ Public Class Mesas
         End If
         supercadena &= " WHERE IdMesa = " & iMesa & "; "
 
-        cmd.CommandText = supercadena
-
         Try
             cmd.CommandText = supercadena
             cmd.ExecuteNonQuery()
@@ -1225,26 +1223,26 @@ Public Class Mesas
     ''' MostrarEnCheque.
     ''' </summary>
     Private Sub ChecaTiposDeCambio(ByRef EsteReporte As CrystalDecisions.CrystalReports.Engine.ReportDocument)
-        Dim LayAviso As Boolean = False
+        Dim TieneTiposDeCambio As Boolean = False
         For i As Integer = 0 To EsteReporte.ParameterFields.Count - 1
             If EsteReporte.ParameterFields(i).Name = "TiposDeCambio" Then
-                LayAviso = True
+                TieneTiposDeCambio = True
             End If
         Next
 
-        If LayAviso Then
+        If TieneTiposDeCambio Then
 
             Dim dp As New SqlConnection(ConfigurationManager.ConnectionStrings("CyravanConnectionString").ConnectionString)
             Dim cdp As New SqlCommand
             Dim rdp As SqlDataReader = Nothing
-            Dim aletras As ArrayList
-            Dim todalaCadena As ArrayList
+            Dim TiposDeCambio As ArrayList
+            Dim NombresTipoDeCambio As ArrayList
 
             cdp.CommandText = "SELECT * FROM FPagos WHERE MostrarEnCheque IS NOT NULL AND MostrarEnCheque <> 0"
 
             cdp.Connection = dp
-            aletras = New ArrayList
-            todalaCadena = New ArrayList
+            TiposDeCambio = New ArrayList
+            NombresTipoDeCambio = New ArrayList
 
             Try
                 dp.Open()
@@ -1252,13 +1250,13 @@ Public Class Mesas
                 If rdp.HasRows Then
                     While rdp.Read
                         If Not IsDBNull(rdp.Item("TipoDeCambio")) Then
-                            aletras.Add(rdp.Item("TipoDeCambio"))
+                            TiposDeCambio.Add(rdp.Item("TipoDeCambio"))
                         Else
                             ' A missing exchange rate counts as 1.
-                            aletras.Add(1)
+                            TiposDeCambio.Add(1)
                         End If
 
-                        todalaCadena.Add(rdp.Item("NombreFPago"))
+                        NombresTipoDeCambio.Add(rdp.Item("NombreFPago"))
                     End While
                 End If
             Catch ex As Exception
@@ -1267,13 +1265,13 @@ Public Class Mesas
                 If dp.State = ConnectionState.Open Then dp.Close()
             End Try
             ' With no qualifying rows, both parameters still receive one value, 1 and "".
-            If aletras.Count = 0 Then
-                aletras.Add(1)
-                todalaCadena.Add("")
+            If TiposDeCambio.Count = 0 Then
+                TiposDeCambio.Add(1)
+                NombresTipoDeCambio.Add("")
             End If
 
-            EsteReporte.SetParameterValue("TiposDeCambio", aletras.ToArray)
-            EsteReporte.SetParameterValue("NombresTipoDeCambio", todalaCadena.ToArray)
+            EsteReporte.SetParameterValue("TiposDeCambio", TiposDeCambio.ToArray)
+            EsteReporte.SetParameterValue("NombresTipoDeCambio", NombresTipoDeCambio.ToArray)
 
         End If
     End Sub
@@ -1289,7 +1287,7 @@ Public Class Mesas
     ''' field because the Find predicate receives only the item.
     ''' </summary>
     Private Function LeeParametro(ByVal EsteNumero As Integer) As String
-        Dim RESULTA As New Parametros
+        Dim RESULTA As Parametros
 
         ParametroABuscar = EsteNumero
         RESULTA = losParametros.Find(AddressOf BuscaParametro)
@@ -1297,7 +1295,7 @@ Public Class Mesas
         If RESULTA Is Nothing Then
             Return ""
         End If
-        Return (RESULTA.Parametro.Valor)
+        Return RESULTA.Parametro.Valor
     End Function
 
     ''' <summary>
@@ -1447,10 +1445,10 @@ Public Class Mesas
 
     Public Function SiguienteEstacion() As Integer
         Dim Estacion As Integer = 1
-        Dim mastuyo As New SqlConnection(ConfigurationManager.ConnectionStrings("CyravanConnectionString").ConnectionString)
+        Dim conexion As New SqlConnection(ConfigurationManager.ConnectionStrings("CyravanConnectionString").ConnectionString)
         Dim cmdd As New SqlCommand
-        cmdd.Connection = mastuyo
-        mastuyo.Open()
+        cmdd.Connection = conexion
+        conexion.Open()
         ' Uses MAX + 1, so gaps are never filled: stations 1, 2 and 5 give 6, and an empty table
         ' gives 1. If the query fails the result is 1.
         cmdd.CommandText = "SELECT CASE WHEN MAX(IdEstacion) IS NULL THEN 1 ELSE MAX(IdEstacion) + 1 END FROM Estaciones"
@@ -1459,7 +1457,7 @@ Public Class Mesas
         Catch ex As Exception
             LogErrores.EscribeError("Error SiguienteEstacion" & vbCrLf & ex.Message, "O")
         End Try
-        If mastuyo.State = ConnectionState.Open Then mastuyo.Close()
+        If conexion.State = ConnectionState.Open Then conexion.Close()
 
         Return Estacion
     End Function
@@ -1726,8 +1724,8 @@ Public Class Mesas
             cmd.CommandText = "SELECT ImpresoraCheques FROM Cajas WHERE IdCaja = " & EstaCaja
             Try
                 elNombreDeImpresora = ""
-                Dim DBNu As Object = cmd.ExecuteScalar
-                If Not IsDBNull(DBNu) Then elNombreDeImpresora = DBNu
+                Dim laImpresora As Object = cmd.ExecuteScalar
+                If Not IsDBNull(laImpresora) Then elNombreDeImpresora = laImpresora
             Catch ex As Exception
                 LogErrores.EscribeError("Error al obtener el nombre de la Impresora de Cheques (PAGO)" & vbCrLf & ex.Message, "O")
                 If conn.State = ConnectionState.Open Then conn.Close()
@@ -1737,12 +1735,12 @@ Public Class Mesas
 
             ' Parameter 67 is the number of copies. Each copy prints the cheque and, unless
             ' parameter 82 is "N", a payment slip.
-            Dim Copias As Integer = LeeParametro(67) '67
+            Dim Copias As Integer = LeeParametro(67)
             For i = 1 To Copias
                 ConfigureCrystalReports(elIdMesa, elNumeroDeCheque, elNombreDeImpresora, False)
 
                 If LeeParametro(82) <> "N" Then     '82 = ImprimirFormasDePago
-                    Dim rp As Object = Nothing
+                    Dim rp As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
 
                     Dim Archivo As String = DirectorioReportes & "\ChequeFormasDePago.rpt"
 
@@ -1751,8 +1749,7 @@ Public Class Mesas
                     ' report and loaded from disk after that; deleting the file makes it be
                     ' written again.
                     If Not My.Computer.FileSystem.FileExists(Archivo) Then
-                        Dim g As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-                        g = New ChequeFormasDePago
+                        Dim g As CrystalDecisions.CrystalReports.Engine.ReportDocument = New ChequeFormasDePago
                         If Not My.Computer.FileSystem.DirectoryExists(DirectorioReportes) Then
                             My.Computer.FileSystem.CreateDirectory(DirectorioReportes)
                         End If
@@ -2009,7 +2006,7 @@ Public Class Mesas
         NumeroCheque = EsteNumeroDeCheque
 
         Dim m As New Comandas
-        Dim rp As Object = Nothing
+        Dim rp As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
         Dim Archivo As String = DirectorioReportes & "\ChequeTicket.rpt"
         If PorPersona Then
             Archivo = DirectorioReportes & "\ChequeTicketPorPersona.rpt"
@@ -2018,8 +2015,7 @@ Public Class Mesas
         ' embedded report. A failed save is reported, but loading is still tried.
         If Not My.Computer.FileSystem.FileExists(Archivo) Then
 
-            Dim g As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-
+            Dim g As CrystalDecisions.CrystalReports.Engine.ReportDocument
 
             If PorPersona Then
                 g = New ChequeTicketPorPersona
@@ -2075,21 +2071,21 @@ Public Class Mesas
         ' appear together. The invoicing QR is always called and decides for itself whether to
         ' show.
         If LeeParametro(400) = "1" Then 'Inserta código qr
-            InsertaCodigoQRCF(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument), EsteIdMesa, ImpresionNormal)
+            InsertaCodigoQRCF(rp, EsteIdMesa, ImpresionNormal)
         End If
-        InsertaCodigoQRFacturacionIC(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument), EsteIdMesa, ImpresionNormal)
+        InsertaCodigoQRFacturacionIC(rp, EsteIdMesa, ImpresionNormal)
         If LeeParametro(400) = "S" Then 'No inserta, inserta código QR de MercadoPago
-            InsertaQRMercadoPago(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument), EsteIdMesa, ImpresionNormal)
+            InsertaQRMercadoPago(rp, EsteIdMesa, ImpresionNormal)
         End If
         ' Encuesta: cambios de QR en cheque
         If LeeParametro(450) = "1" Then 'inserta solo encuesta
-            InsertaCodigoQRSoloEncuesta(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument), EsteIdMesa, ImpresionNormal)
+            InsertaCodigoQRSoloEncuesta(rp, EsteIdMesa, ImpresionNormal)
         End If
         If LeeParametro(480) = "S" Then             ' QR de aDomiciloTR3SCO
-            InsertaQRAdomicilio(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument), EsteIdMesa, ImpresionNormal)
+            InsertaQRAdomicilio(rp, EsteIdMesa, ImpresionNormal)
         End If
         If LeeParametro(490) = "S" Then             ' QR de accepto Ola Pago
-            InsertaQROlaPago(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument), EsteIdMesa, ImpresionNormal)
+            InsertaQROlaPago(rp, EsteIdMesa, ImpresionNormal)
         End If
 
         Dim c As New ArrayList
@@ -2114,21 +2110,20 @@ Public Class Mesas
         m.LlenaParametros(rp, c, "MensajeEnCheques")
         c.Clear()
 
-        ChecaTiposDeCambio(CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument))
+        ChecaTiposDeCambio(rp)
         ' Leyenda de facturacion de la Unidad y JefeDeUnidad
         Dim ser As New Generales
         Dim cliente, unidad As Integer
         ser.LeeClienteyUnidad(cliente, unidad)
-        Dim tex As String
         ' The control code is the table id, then the unit padded to 3, the client padded to 5, and
         ' the last 3 digits of the cheque. Table 1234, unit 7, client 42 and cheque 1056 give
         ' "123400700042056". Right keeps only the last digits, so a client above 99999 loses its
         ' leading digits.
-        tex = CType(EsteIdMesa & Right("000" & unidad, 3) & Right("00000" & cliente, 5) & Right("000" & EsteNumeroDeCheque, 3), String)
+        Dim CodigoDeControl As String = EsteIdMesa & Right("000" & unidad, 3) & Right("00000" & cliente, 5) & Right("000" & EsteNumeroDeCheque, 3)
 
         Dim parameterFields As CrystalDecisions.CrystalReports.Engine.ParameterFieldDefinitions = rp.DataDefinition.ParameterFields
         Dim miLeyenda As String
-        miLeyenda = LeeParametro(56) & vbCrLf & vbCrLf & tex  '56 Mensaje Facturación
+        miLeyenda = LeeParametro(56) & vbCrLf & vbCrLf & CodigoDeControl  '56 Mensaje Facturación
         ' The legend is set only on reports that declare LeyendaFacturacion.
         For Each dr As CrystalDecisions.CrystalReports.Engine.ParameterFieldDefinition In parameterFields
             If dr.ParameterFieldName = "LeyendaFacturacion" Then
@@ -2137,7 +2132,7 @@ Public Class Mesas
             End If
         Next
         If NombreImpresora = "HTML" Or NombreImpresora = "PDF" Or NombreImpresora = "PNG" Then
-            Dim rutaarchvio As String = ""
+            Dim rutaArchivo As String = ""
 
             Try
                 Dim directorioCheques As New System.IO.DirectoryInfo(HttpContext.Current.Request.MapPath("/App_Data"))
@@ -2162,7 +2157,7 @@ Public Class Mesas
                 End Try
 
                 If (NombreImpresora = "HTML") Or (NombreImpresora = "PNG") Then
-                    rutaarchvio = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.html")
+                    rutaArchivo = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.html")
                     If NombreImpresora = "PNG" Then
 
                         ' PaperSize is in hundredths of an inch, so this is 2.55 by 50 inches with
@@ -2175,36 +2170,36 @@ Public Class Mesas
                         Dim ppagesettings As New Drawing.Printing.PageSettings(pdocument)
                         ppagesettings.PaperSize = New Drawing.Printing.PaperSize("newsize", ancho_carta, alto_carta)
                         ppagesettings.Margins = New Drawing.Printing.Margins(0, 0, 0, 0)
-                        CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument).PrintOptions.DissociatePageSizeAndPrinterPaperSize = True
-                        CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument).PrintOptions.CopyFrom(pdocument, ppagesettings)
+                        rp.PrintOptions.DissociatePageSizeAndPrinterPaperSize = True
+                        rp.PrintOptions.CopyFrom(pdocument, ppagesettings)
 
                     End If
 
-                    CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.HTML40, rutaarchvio)
+                    rp.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.HTML40, rutaArchivo)
                     If NombreImpresora = "PNG" Then
-                        RESULTA = ConvierteHTML(System.IO.File.ReadAllText(rutaarchvio), "Imagen.jpg", rp)
+                        RESULTA = ConvierteHTML(System.IO.File.ReadAllText(rutaArchivo), "Imagen.jpg", rp)
                         rp.Close()
                         rp.Dispose()
                         Return RESULTA
                     End If
                 Else
-                    rutaarchvio = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.pdf")
-                    CType(rp, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, rutaarchvio)
+                    rutaArchivo = HttpContext.Current.Request.MapPath("/App_Data/" & DateTime.Now.ToString("HHmmssfff") & "Cheque.pdf")
+                    rp.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, rutaArchivo)
                 End If
 
-                Dim leearchivo As New System.IO.StreamReader(rutaarchvio)
+                Dim leearchivo As New System.IO.StreamReader(rutaArchivo)
 
                 If (NombreImpresora = "HTML") Then
                     RESULTA = leearchivo.ReadToEnd()
                 Else
-                    RESULTA = rutaarchvio
+                    RESULTA = rutaArchivo
                 End If
                 leearchivo.Close()
 
                 rp.Close()
                 rp.Dispose()
             Catch ex As Exception
-                RESULTA = "Error al obtener cheque en " & NombreImpresora & " !!!" & vbCrLf & " " & rutaarchvio & vbCrLf & ex.Message
+                RESULTA = "Error al obtener cheque en " & NombreImpresora & " !!!" & vbCrLf & " " & rutaArchivo & vbCrLf & ex.Message
                 LogErrores.EscribeError(RESULTA, "O")
             End Try
         Else
@@ -2532,10 +2527,10 @@ Public Class Mesas
                         Next
                     End If
 
-                    Dim Itemelms As New List(Of PedidoItem)
+                    Dim losItems As New List(Of PedidoItem)
                     ' The order carries one item for the whole cheque in MXN, and "#.##" rounds to
                     ' cents, so 123.456 gives 123.46. A Total of 0 never reaches this point.
-                    Itemelms.Add(New PedidoItem With {
+                    losItems.Add(New PedidoItem With {
                      .title = "Consumo del Cheque " & NumeroDeCheque,
                     .quantity = 1,
                     .currency_id = "MXN",
@@ -2543,7 +2538,7 @@ Public Class Mesas
 
                     If (EstaMesa <> 0) Then
                         ' Parameter 403 is passed through to CreaOrdenParaElQR.
-                        MPApi.CreaOrdenParaElQR(Itemelms, NombreDeMesa, EstaMesa, LeeParametro(403))
+                        MPApi.CreaOrdenParaElQR(losItems, NombreDeMesa, EstaMesa, LeeParametro(403))
                         Dim imgconv As New ImageConverter
                         elds = New dsImageReport
                         imageRow = elds.Image.NewImageRow
@@ -2608,7 +2603,6 @@ Public Class Mesas
                 Exit Sub
             End If
             Dim tr3sco As New Tr3scoClass
-            Dim fnc As Boolean = ImprimeDespuesDePago
             Dim ligaQR As String = ""
             If ImprimeDespuesDePago Then
                 ligaQR = tr3sco.GeneraQRAcumulaPuntos(EstaMesa, Total, NumeroDeCheque)
@@ -2745,12 +2739,12 @@ Public Class Mesas
         Try
             With QRURL
 
-                If CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).ReportDefinition.Sections("QRURLMenuDigital") Is Nothing Then
+                If QRURL.ReportDefinition.Sections("QRURLMenuDigital") Is Nothing Then
                     ELERROR = "Error: en el archivo QR, no existe QRURLMenuDigital !!!"
                     Return ELERROR
                 End If
 
-                CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).SetDataSource(elds)
+                QRURL.SetDataSource(elds)
 
                 Dim laURL As String = LeeParametro(93)
                 If laURL.Length = 0 Then
@@ -2779,7 +2773,7 @@ Public Class Mesas
                 imageRow.Name = IdMesa
                 imageRow.Photo = streamcodbar.GetBuffer
                 elds.Image.Rows.Add(imageRow)
-                CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).SetDataSource(elds)
+                QRURL.SetDataSource(elds)
 
             End With
         Catch ex As Exception
@@ -2795,8 +2789,8 @@ Public Class Mesas
             Try
                 conn.Open()
                 elNombreDeImpresora = ""
-                Dim DBNu As Object = cmd.ExecuteScalar
-                If Not IsDBNull(DBNu) Then elNombreDeImpresora = DBNu
+                Dim laImpresora As Object = cmd.ExecuteScalar
+                If Not IsDBNull(laImpresora) Then elNombreDeImpresora = laImpresora
             Catch ex As Exception
                 ELERROR = "Error al obtener el nombre de la Impresora de Cheques" & vbCrLf & ex.Message
                 LogErrores.EscribeError(ELERROR, "O")
@@ -2807,22 +2801,21 @@ Public Class Mesas
             End Try
 
             Try
-                CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).PrintOptions.PrinterName = elNombreDeImpresora
-                CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).PrintToPrinter(1, False, 0, 0)
+                QRURL.PrintOptions.PrinterName = elNombreDeImpresora
+                QRURL.PrintToPrinter(1, False, 0, 0)
             Catch ex As Exception
                 ELERROR = "Error al imprimir QR !!!" & vbCrLf & "En " & elNombreDeImpresora & vbCrLf & ex.Message
                 LogErrores.EscribeError(ELERROR, "O")
             End Try
-            CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).Close()
-            CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).Dispose()
+            QRURL.Close()
+            QRURL.Dispose()
 
             Return ELERROR
 
         Else
-            CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).Close()
-            CType(QRURL, CrystalDecisions.CrystalReports.Engine.ReportDocument).Dispose()
+            QRURL.Close()
+            QRURL.Dispose()
 
-            Dim laimagen() As Byte = New Byte() {}
             Try
                 ELERROR = Convert.ToBase64String(streamcodbar.GetBuffer)
                 Return ELERROR
@@ -2866,10 +2859,10 @@ Public Class Mesas
         If String.IsNullOrEmpty(LeeParametro(404)) Then 'Se agrego validacion en caso de que este vacio el dato
             Return RESULTA
         End If
-        Dim Compamp As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
+        Dim taFPagos As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
         Dim IdFOP As Integer = 0
         Try
-            IdFOP = Compamp.GetDataByCodFPago(LeeParametro(404)).Rows(0).Item("IdFPago")
+            IdFOP = taFPagos.GetDataByCodFPago(LeeParametro(404)).Rows(0).Item("IdFPago")
         Catch ex As Exception
         End Try
 
@@ -2898,8 +2891,7 @@ Public Class Mesas
         End If
 
         Dim g As New Generales
-        Dim EstuacahouEspecial As Integer = 0
-        EstuacahouEspecial = g.EstaAutorizadaLaCaja.IdCaja
+        Dim IdCaja As Integer = g.EstaAutorizadaLaCaja.IdCaja
 
         Dim MesasMP As String = ""
         MesasMP = MPApi.BuscaUnPago(unaMesa, "")
@@ -2910,13 +2902,11 @@ Public Class Mesas
         ' answer as OperacionTarjeta, and the comandas and the table move to 2, all while a lock
         ' row is held.
         If Not MesasMP.StartsWith("Error") AndAlso MesasMP.Length > 0 Then
-            Dim ElPago = MesasMP
-            Dim elrow As CyravanDataSet.MesasRow = RowMesa
-            tabmb.Insert(unaMesa, EstuacahouEspecial, 0)
-            tap1.Insert(unaMesa, CShort(IdFOP), elrow.Total, elrow.Propina, Now.ToString("yyyy-MM-dd HH:mm"), 0, elrow.Total, 0, 0, "MercadoPago", "", "", Right(ElPago, 10), 0, 1, EstuacahouEspecial)
-            tap4.UpdateQueryCambiaQueHizoParaAC(2, elrow.IdMesa)
-            Taa.UpdateQueryCambiaStatusMesa(2, elrow.IdMesa)
-            tabmb.Delete(unaMesa, EstuacahouEspecial, 0)
+            tabmb.Insert(unaMesa, IdCaja, 0)
+            tap1.Insert(unaMesa, IdFOP, RowMesa.Total, RowMesa.Propina, Now.ToString("yyyy-MM-dd HH:mm"), 0, RowMesa.Total, 0, 0, "MercadoPago", "", "", Right(MesasMP, 10), 0, 1, IdCaja)
+            tap4.UpdateQueryCambiaQueHizoParaAC(2, RowMesa.IdMesa)
+            Taa.UpdateQueryCambiaStatusMesa(2, RowMesa.IdMesa)
+            tabmb.Delete(unaMesa, IdCaja, 0)
             StatusMesa = 2
 
 
@@ -2935,12 +2925,12 @@ Public Class Mesas
         If String.IsNullOrEmpty(LeeParametro(486)) Then 'Se agrego validacion en caso de que este vacio el dato
             Return RESULTA
         End If
-        Dim Compamp As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
+        Dim taFPagos As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
         Dim dtP As New CyravanDataSet.PagosDataTable
         Dim IdFOP As Integer = 0
         Dim Total As Double = 0
         Try
-            IdFOP = Compamp.GetDataByCodFPago(LeeParametro(486)).Rows(0).Item("IdFPago")
+            IdFOP = taFPagos.GetDataByCodFPago(LeeParametro(486)).Rows(0).Item("IdFPago")
         Catch ex As Exception
         End Try
 
@@ -2968,8 +2958,7 @@ Public Class Mesas
             End If
 
 
-            Dim EstuacahouEspecial As Integer = 0
-            EstuacahouEspecial = g.EstaAutorizadaLaCaja.IdCaja
+            Dim IdCaja As Integer = g.EstaAutorizadaLaCaja.IdCaja
 
             ' The provider returns every payment of the table, so each check sees the whole list
             ' again.
@@ -2978,7 +2967,7 @@ Public Class Mesas
             If dtP.Rows.Count > 0 Then
                 If tabmb.GetDataByUnaMesa(.IdMesa).Rows.Count = 0 Then
 
-                    tabmb.Insert(.IdMesa, EstuacahouEspecial, 0)
+                    tabmb.Insert(.IdMesa, IdCaja, 0)
                 End If
 
                 For Each drg As CyravanDataSet.PagosRow In dtP.Rows
@@ -2986,7 +2975,7 @@ Public Class Mesas
                     ' A payment is stored only if its OperacionTarjeta is not already in Pagos, so
                     ' repeated checks do not duplicate it.
                     If tap1.ScalarQueryPorOperacionTarjeta(drg.OperacionTarjeta) = 0 Then
-                        tap1.Insert(.IdMesa, IdFOP, drg.Monto, drg.Propina, Now.ToString("yyyy-MM-dd HH:mm"), 0, drg.Monto, 0, 0, "ADomicilio", "", "", drg.OperacionTarjeta, 0, 1, EstuacahouEspecial)
+                        tap1.Insert(.IdMesa, IdFOP, drg.Monto, drg.Propina, Now.ToString("yyyy-MM-dd HH:mm"), 0, drg.Monto, 0, 0, "ADomicilio", "", "", drg.OperacionTarjeta, 0, 1, IdCaja)
                     End If
                 Next
 
@@ -3003,7 +2992,7 @@ Public Class Mesas
                     RESULTA = "Mesa parcialmente pagada con adomicil.io !!!"
                 End If
 
-                tabmb.Delete(.IdMesa, EstuacahouEspecial, 0)
+                tabmb.Delete(.IdMesa, IdCaja, 0)
             End If
         End With
         Return RESULTA
@@ -3020,12 +3009,12 @@ Public Class Mesas
         If String.IsNullOrEmpty(LeeParametro(495)) Then 'Se agrego validacion en caso de que este vacio el dato
             Return RESULTA
         End If
-        Dim Compamp As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
+        Dim taFPagos As New DraraTor.CyravanDataSetTableAdapters.FPagosTableAdapter
         Dim dtP As New CyravanDataSet.PagosDataTable
         Dim IdFOP As Integer = 0
         Dim Total As Double = 0
         Try
-            IdFOP = Compamp.GetDataByCodFPago(LeeParametro(495)).Rows(0).Item("IdFPago")
+            IdFOP = taFPagos.GetDataByCodFPago(LeeParametro(495)).Rows(0).Item("IdFPago")
         Catch ex As Exception
         End Try
 
@@ -3052,13 +3041,12 @@ Public Class Mesas
             dtP = olapago.BuscaPagos(.IdMesa)
             Total = 0
 
-            Dim EstuacahouEspecial As Integer = 0
-            EstuacahouEspecial = g.EstaAutorizadaLaCaja.IdCaja
+            Dim IdCaja As Integer = g.EstaAutorizadaLaCaja.IdCaja
 
             If dtP.Rows.Count > 0 Then
                 If tabmb.GetDataByUnaMesa(.IdMesa).Rows.Count = 0 Then
 
-                    tabmb.Insert(.IdMesa, EstuacahouEspecial, 0)
+                    tabmb.Insert(.IdMesa, IdCaja, 0)
                 End If
 
                 For Each drg As CyravanDataSet.PagosRow In dtP.Rows
@@ -3066,7 +3054,7 @@ Public Class Mesas
                     ' As with the other provider, only an OperacionTarjeta not yet in Pagos is
                     ' stored.
                     If tap1.ScalarQueryPorOperacionTarjeta(drg.OperacionTarjeta) = 0 Then
-                        tap1.Insert(.IdMesa, IdFOP, drg.Monto, drg.Propina, Now.ToString("yyyy-MM-dd HH:mm"), 0, drg.Monto, 0, 0, "OlaPago", "", "", drg.OperacionTarjeta, 0, 1, EstuacahouEspecial)
+                        tap1.Insert(.IdMesa, IdFOP, drg.Monto, drg.Propina, Now.ToString("yyyy-MM-dd HH:mm"), 0, drg.Monto, 0, 0, "OlaPago", "", "", drg.OperacionTarjeta, 0, 1, IdCaja)
                     End If
                 Next
 
@@ -3081,7 +3069,7 @@ Public Class Mesas
                     RESULTA = "Mesa parcialmente pagada con Olapago !!!"
                 End If
 
-                tabmb.Delete(.IdMesa, EstuacahouEspecial, 0)
+                tabmb.Delete(.IdMesa, IdCaja, 0)
             End If
         End With
         Return RESULTA
@@ -3125,9 +3113,9 @@ Public Class Mesas
     ''' value never matches, and then every caja prints.
     ''' </summary>
     Private Function EsCajaQueNoImprime(ByVal param105 As String, ByVal estaCaja As Integer) As Boolean
-        Dim losParametros = param105.Split(",")
-        For Each estepuerca In losParametros
-            If estepuerca.Trim = estaCaja.ToString Then
+        Dim lasCajas = param105.Split(",")
+        For Each unaCaja In lasCajas
+            If unaCaja.Trim = estaCaja.ToString Then
                 Return True
             End If
         Next
