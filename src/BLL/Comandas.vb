@@ -240,8 +240,7 @@ Public Class Comandas
             End If
             EstaRespuesta.MensajeError = ""
 
-            Dim Este As Integer
-            Este = TraeNumeroDeComanda(IdMesa, NuevaComanda)
+            Dim NumComanda As Integer = TraeNumeroDeComanda(IdMesa, NuevaComanda)
 
             Dim IdCaja As Integer = 0
             m.TraeCaja("", 0, IdCaja)
@@ -264,7 +263,7 @@ Public Class Comandas
                                                     "Precio, Descuento, Monto, IVA, " & _
                                                     "IdEmpleado, QueHizo, AQueHora, Modificadores, " & _
                                                     "Tiempo, CodigosModificadores, Persona, IEPS, " & _
-                                                    "EsPaquete, IdComandaPaquete) SELECT " & IdMesa & "," & Este & ", IdProducto, " & Cantidad & ", " & _
+                                                    "EsPaquete, IdComandaPaquete) SELECT " & IdMesa & "," & NumComanda & ", IdProducto, " & Cantidad & ", " & _
                                                     Precio & ", 0, " & Monto & ", " & _
                                                     "ROUND(" & Monto & " - (" & Monto & "/(1 + Iva)),2) , " & _
                                                     IdEmpleado & ", 0, GETDATE(), @Modificadores," & Tiempo & ",@CodigosModificadores, " & _
@@ -611,7 +610,6 @@ Public Class Comandas
                                             "                                         SUM(IVA) as IVA, SUM(IEPS) as IEPS FROM Comandas C WHERE C.IdMesa = " & EsteIdMesa & ") as S " & _
                                     "WHERE IdMesa = " & EsteIdMesa & "; " & _
                             "SELECT Total FROM Mesas WHERE IdMesa = " & EsteIdMesa
-        cmd.CommandText &= ""
         Try
             conn.Open()
             TotalDeLaMesa = cmd.ExecuteScalar
@@ -689,7 +687,6 @@ Public Class Comandas
     ''' Find. The id must be present in losParametros.
     ''' </summary>
     Private Function LeeParametro(ByVal EsteNumero As Integer) As String
-        Dim miParametro As New Parametros
         ParametroABuscar = EsteNumero
         Return losParametros.Find(AddressOf BuscaParametro).Parametro.Valor
     End Function
@@ -798,15 +795,14 @@ Public Class Comandas
             Return EstaRespuesta
         End Try
 
-        Dim myReportDocument As Object = Nothing
-        Dim myReport2DocumentMaestra As Object = Nothing
+        Dim myReportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+        Dim myReportDocumentMaestra As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
 
         ' The template is written from the compiled FormatoComanda class only when the file is
         ' missing. After that the file on disk is what gets loaded, so edits to it take effect and
         ' are not overwritten.
         If Not My.Computer.FileSystem.FileExists(DirectorioReportes & "\Comanda.rpt") Then
-            Dim myFormatoComanda As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-            myFormatoComanda = New FormatoComanda
+            Dim myFormatoComanda As CrystalDecisions.CrystalReports.Engine.ReportDocument = New FormatoComanda
             If Not My.Computer.FileSystem.DirectoryExists(DirectorioReportes) Then
                 My.Computer.FileSystem.CreateDirectory(DirectorioReportes)
             End If
@@ -835,8 +831,7 @@ Public Class Comandas
         End Try
 
         If Not My.Computer.FileSystem.FileExists(DirectorioReportes & "\ComandaMaestra.rpt") Then
-            Dim myFormatoComanda As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-            myFormatoComanda = New ComandaMaestra
+            Dim myFormatoComanda As CrystalDecisions.CrystalReports.Engine.ReportDocument = New ComandaMaestra
             If Not My.Computer.FileSystem.DirectoryExists(DirectorioReportes) Then
                 My.Computer.FileSystem.CreateDirectory(DirectorioReportes)
             End If
@@ -847,21 +842,21 @@ Public Class Comandas
                 EstaRespuesta.MensajeError &= "Error al guardar formato Comanda Maestra !!! " & ex.Message
             End Try
         End If
-        myReport2DocumentMaestra = New CrystalDecisions.CrystalReports.Engine.ReportDocument
+        myReportDocumentMaestra = New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Try
-            myReport2DocumentMaestra.Load(DirectorioReportes & "\ComandaMaestra.rpt")
+            myReportDocumentMaestra.Load(DirectorioReportes & "\ComandaMaestra.rpt")
         Catch ex As Exception
             LogErrores.EscribeError("Error ImprimeComanda load ComandaMaestra.rpt" & vbCrLf & ex.Message, "O")
             EstaRespuesta.MensajeError &= "Error al cargar formato Comanda Maestra !!! " & ex.Message
         End Try
 
         ' HoraImpresion is rewritten to CurrentTime, so the ticket shows the time of printing.
-        For Each FormulaField As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition In CType(myReportDocument, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields
+        For Each FormulaField As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition In myReportDocument.DataDefinition.FormulaFields
             If FormulaField.Name.Contains("HoraImpresion") Then
                 FormulaField.Text = """Hora: "" & CurrentTime "
             End If
         Next FormulaField
-        For Each FormulaField As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition In CType(myReport2DocumentMaestra, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields
+        For Each FormulaField As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition In myReportDocumentMaestra.DataDefinition.FormulaFields
             If FormulaField.Name.Contains("HoraImpresion") Then
                 FormulaField.Text = """Hora: "" & CurrentTime "
             End If
@@ -877,13 +872,13 @@ Public Class Comandas
 
         Dim miMesa As New BLL.Mesas
         cmd.CommandText = "SELECT Mesa, IdCaja FROM Mesas WHERE IdMesa = " & EsteIdMesa
-        Dim labmesa As String = ""
+        Dim laMesa As String = ""
         Dim IdCaja As Integer = 0
         Try
             r = cmd.ExecuteReader
             If r.HasRows Then
                 While r.Read
-                    labmesa = r("Mesa")
+                    laMesa = r("Mesa")
                     IdCaja = r("IdCaja")
                 End While
             End If
@@ -907,7 +902,7 @@ Public Class Comandas
         ' station printers are used below.
         If IdCajaAutorizada = IdCaja Then 'AQUI DEBO CHECAR POR IDMESA NO POR IDCAJA
             Dim mesaEstacion As New Mesas
-            IdEstacion = mesaEstacion.TraeEstacionDeUnaMesa(labmesa, "")
+            IdEstacion = mesaEstacion.TraeEstacionDeUnaMesa(laMesa, "")
         End If
 
         Dim CualImpresora As String = ""
@@ -975,7 +970,7 @@ Public Class Comandas
                                 conn.Close()
                             End If
                             myReportDocument.Close()
-                            myReport2DocumentMaestra.Close()
+                            myReportDocumentMaestra.Close()
                             Return EstaRespuesta
                         End If
                     End If
@@ -991,7 +986,7 @@ Public Class Comandas
                 conn.Close()
             End If
             myReportDocument.Close()
-            myReport2DocumentMaestra.Close()
+            myReportDocumentMaestra.Close()
             Return EstaRespuesta
         End Try
 
@@ -1008,7 +1003,7 @@ Public Class Comandas
         '****************************************************************
         ' SE HACE LA DE COMANDAS DE ALIMENTOS
         If LeeParametro(48) <> "0" Then
-            CType(myReport2DocumentMaestra.ReportDefinition.ReportObjects.Item("Text3"), CrystalDecisions.CrystalReports.Engine.TextObject).Text = "* COMANDA MAESTRA *" & vbCrLf & "ALIMENTOS"
+            CType(myReportDocumentMaestra.ReportDefinition.ReportObjects.Item("Text3"), CrystalDecisions.CrystalReports.Engine.TextObject).Text = "* COMANDA MAESTRA *" & vbCrLf & "ALIMENTOS"
             cmd2.CommandText = "SELECT COUNT(IdComanda) FROM Comandas C " & _
                                 "INNER JOIN Productos P ON C.IdProducto = P.IdProducto " & _
                                 "INNER JOIN GrupoProductos G ON G.IdGrupo = P.IdGrupo " & _
@@ -1034,7 +1029,7 @@ Public Class Comandas
                                 If Not IsDBNull(r2("Copias")) Then
                                     Copias = r2("Copias")
                                 End If
-                                ConfigureCrystalReports(myReport2DocumentMaestra, EsteIdMesa, IdCaja, 0, _
+                                ConfigureCrystalReports(myReportDocumentMaestra, EsteIdMesa, IdCaja, 0, _
                                                         "A", r2("NombreEnEstacion").ToString, r2("NombreEnEstacion").ToString, CualImpresora, IdEmpleado, _
                                                         Copias)
                                 If CualImpresora.Length > 0 Then
@@ -1043,7 +1038,7 @@ Public Class Comandas
                                         conn.Close()
                                     End If
                                     conn2.Close()
-                                    myReport2DocumentMaestra.Close()
+                                    myReportDocumentMaestra.Close()
                                     Return EstaRespuesta
                                 End If
                             Next
@@ -1058,7 +1053,7 @@ Public Class Comandas
                     conn.Close()
                 End If
                 conn2.Close()
-                myReport2DocumentMaestra.Close()
+                myReportDocumentMaestra.Close()
                 Return EstaRespuesta
             End Try
         End If
@@ -1066,7 +1061,7 @@ Public Class Comandas
         ' SE HACE LA DE COMANDAS DE BEBIDAS
         '
         If LeeParametro(49) <> "0" Then
-            CType(myReport2DocumentMaestra.ReportDefinition.ReportObjects.Item("Text3"), CrystalDecisions.CrystalReports.Engine.TextObject).Text = "* COMANDA MAESTRA *" & vbCrLf & "BEBIDAS"
+            CType(myReportDocumentMaestra.ReportDefinition.ReportObjects.Item("Text3"), CrystalDecisions.CrystalReports.Engine.TextObject).Text = "* COMANDA MAESTRA *" & vbCrLf & "BEBIDAS"
             cmd2.CommandText = "SELECT COUNT(IdComanda) FROM Comandas C " & _
                                 "INNER JOIN Productos P ON C.IdProducto = P.IdProducto " & _
                                 "INNER JOIN GrupoProductos G ON G.IdGrupo = P.IdGrupo " & _
@@ -1092,7 +1087,7 @@ Public Class Comandas
                                 If Not IsDBNull(r2("Copias")) Then
                                     Copias = r2("Copias")
                                 End If
-                                ConfigureCrystalReports(myReport2DocumentMaestra, EsteIdMesa, IdCaja, 0, _
+                                ConfigureCrystalReports(myReportDocumentMaestra, EsteIdMesa, IdCaja, 0, _
                                                         "B", r2("NombreEnEstacion").ToString, r2("NombreEnEstacion").ToString, CualImpresora, IdEmpleado, _
                                                         Copias)
                                 If CualImpresora.Length > 0 Then
@@ -1101,7 +1096,7 @@ Public Class Comandas
                                         conn.Close()
                                     End If
                                     conn2.Close()
-                                    myReport2DocumentMaestra.Close()
+                                    myReportDocumentMaestra.Close()
                                     Return EstaRespuesta
                                 End If
                             Next
@@ -1116,13 +1111,13 @@ Public Class Comandas
                     conn.Close()
                 End If
                 conn2.Close()
-                myReport2DocumentMaestra.Close()
+                myReportDocumentMaestra.Close()
                 Return EstaRespuesta
             End Try
         End If
 
-        myReport2DocumentMaestra.Close()
-        myReport2DocumentMaestra.Dispose()
+        myReportDocumentMaestra.Close()
+        myReportDocumentMaestra.Dispose()
 
         If conn2.State = ConnectionState.Open Then
             conn2.Close()
@@ -1153,12 +1148,12 @@ Public Class Comandas
 
         'Libera los objetos
         If myReportDocument IsNot Nothing Then
-            CType(myReportDocument, CrystalDecisions.CrystalReports.Engine.ReportDocument).Close()
-            CType(myReportDocument, CrystalDecisions.CrystalReports.Engine.ReportDocument).Dispose()
+            myReportDocument.Close()
+            myReportDocument.Dispose()
         End If
-        If myReport2DocumentMaestra IsNot Nothing Then
-            CType(myReport2DocumentMaestra, CrystalDecisions.CrystalReports.Engine.ReportDocument).Close()
-            CType(myReport2DocumentMaestra, CrystalDecisions.CrystalReports.Engine.ReportDocument).Dispose()
+        If myReportDocumentMaestra IsNot Nothing Then
+            myReportDocumentMaestra.Close()
+            myReportDocumentMaestra.Dispose()
         End If
 
         Return EstaRespuesta
@@ -1171,7 +1166,7 @@ Public Class Comandas
                                 ByVal EsteIdMesa As Integer, ByVal NoCaja As Integer, _
                                 ByVal EsteIdComanda As Integer, ByVal EstaFamilia As String, _
                                 ByVal DondeImprime As String, Optional ByVal EstaImpresora As String = "", _
-                                Optional ByRef Mensaje As String = "", Optional ByVal QuieEnvio As Integer = 0, Optional ByVal Copias As Integer = 1)
+                                Optional ByRef Mensaje As String = "", Optional ByVal QuienEnvio As Integer = 0, Optional ByVal Copias As Integer = 1)
         ' For a DATASET report the data comes from icDataSet. Each table is filled only while it
         ' is empty, so data is loaded once per Comandas instance and reused by later prints.
         ' Master templates are recognized by "MAESTRA" in the file name.
@@ -1246,7 +1241,7 @@ Public Class Comandas
         ' QuienEnvio is set only when the template defines it, so templates may leave it out.
         For Each myParameterField As CrystalDecisions.CrystalReports.Engine.ParameterFieldDefinition In EsteReporte.DataDefinition.ParameterFields
             If myParameterField.Name = "QuienEnvio" Then
-                parametroFields.Add(QuieEnvio)
+                parametroFields.Add(QuienEnvio)
                 LlenaParametros(EsteReporte, parametroFields, "QuienEnvio")
                 parametroFields.Clear()
             End If
@@ -1283,11 +1278,11 @@ Public Class Comandas
         'Loops through the items in the ArrayList containing the passed in values
         'Creates a new instance of a ParameterDiscreteValue object for each value
         'And populates the properties based on the values in the ArrayList
-        For Each [Object] As Object In myArrayList
+        For Each valor As Object In myArrayList
             Dim myParameterDiscreteValue As New CrystalDecisions.Shared.ParameterDiscreteValue
-            myParameterDiscreteValue.Value = [Object].ToString
+            myParameterDiscreteValue.Value = valor.ToString
             currentParameterValues.Add(myParameterDiscreteValue)
-        Next [Object]
+        Next valor
 
         ' Apply the current values to the ParameterFieldDefinition.
         myParameterFieldDefinition.ApplyCurrentValues(currentParameterValues)
@@ -1373,7 +1368,7 @@ Public Class Comandas
         Dim IdCaja As Integer = 0
         miMesa.TraeCaja(EsteIdMesa, 0, IdCaja)
 
-        Dim Cuenta As String = ""
+        Dim Consulta As String = ""
 
         'LA MESA ES PARA LLEVAR HAY QUE VER SI ESTA CERRADA Y SI TODAS SUS COMANDAS SE PUEDEN COMPENSAR !!!
         Dim IdMesaChecada As Integer = g.ChecaSiHayQueCancelarCheque(EsteIdMesa, 0)
@@ -1401,8 +1396,7 @@ Public Class Comandas
             Return EstaRespuesta
         End If
 
-        Dim Este As Integer
-        Este = TraeNumeroDeComanda(EsteIdMesa, NuevaComanda)
+        Dim NumComanda As Integer = TraeNumeroDeComanda(EsteIdMesa, NuevaComanda)
 
         cmd.CommandText = "SELECT ElMasCaro, SumaProductos FROM Productos WHERE IdProducto = " & unaComanda.IdProducto
 
@@ -1438,36 +1432,36 @@ Public Class Comandas
 
         ' The main row gets Cantidad 1, EsPaquete 1, IdComandaPaquete 0 and Enviada set to now,
         ' with IVA at the product's rate.
-        Cuenta = "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
+        Consulta = "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
                                     "Precio, Descuento, Monto, IVA, IEPS, " & _
                                     "IdEmpleado, QueHizo, AQueHora, Tiempo, Persona, Enviada, " & _
                                     "Modificadores, CodigosModificadores, EsPaquete, IdComandaPaquete ) " & _
-                                "SELECT " & EsteIdMesa & "," & Este & ", " & unaComanda.IdProducto & ", 1, Precio, 0, " & _
+                                "SELECT " & EsteIdMesa & "," & NumComanda & ", " & unaComanda.IdProducto & ", 1, Precio, 0, " & _
                                 unaComanda.Monto & ", ROUND(" & unaComanda.Monto & " - (" & unaComanda.Monto & "/(1 + Iva)),2), " & _
                                 "0, " & IdEmpleado & ", 0, GETDATE(), " & Tiempo & ", " & Persona & ", GETDATE(), " & _
                                 "'', '', 1, 0 FROM Productos WHERE IdProducto = " & unaComanda.IdProducto & "; "
 
         ' @IdPrincipal must be read right after the main insert. The children below point to it
         ' through IdComandaPaquete.
-        Cuenta &= "DECLARE @IdPrincipal int; " & _
+        Consulta &= "DECLARE @IdPrincipal int; " & _
                     "SELECT @IdPrincipal = SCOPE_IDENTITY(); "
 
         Dim NumParametro As Integer = 0
         cmd.Parameters.Clear()
-        For Each unCualquiera As CyravanLocalWS.Paquete In ProductosDeUnPaquete
-            If Not unCualquiera.Principal Then
+        For Each unProducto As CyravanLocalWS.Paquete In ProductosDeUnPaquete
+            If Not unProducto.Principal Then
                 ' Children carry no price: Monto, IVA and IEPS are 0. The parameter names @Mod0,
                 ' @Cod0 and so on count only the non-main elements.
-                Cuenta &= "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
+                Consulta &= "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
                                                 "Precio, Descuento, Monto, IVA, IEPS, " & _
                                                 "IdEmpleado, QueHizo, AQueHora, Tiempo, Persona, Enviada, " & _
                                                 "Modificadores, CodigosModificadores, EsPaquete, IdComandaPaquete ) " & _
-                                            "SELECT  " & EsteIdMesa & "," & Este & ", " & unCualquiera.IdProducto & ", " & unCualquiera.Cantidad & ", " & _
+                                            "SELECT  " & EsteIdMesa & "," & NumComanda & ", " & unProducto.IdProducto & ", " & unProducto.Cantidad & ", " & _
                                             "Precio, 0, 0, 0, 0, " & IdEmpleado & ", 0, GETDATE(), " & Tiempo & ", " & Persona & ", GETDATE(), " & _
                                             "@Mod" & NumParametro & ", @Cod" & NumParametro & ", 1, @IdPrincipal FROM Productos " & _
-                                            "WHERE IdProducto = " & unCualquiera.IdProducto & "; "
-                cmd.Parameters.AddWithValue("@Mod" & NumParametro, If(unCualquiera.Modificadores, ""))
-                cmd.Parameters.AddWithValue("@Cod" & NumParametro, If(unCualquiera.CodigosModificadores, ""))
+                                            "WHERE IdProducto = " & unProducto.IdProducto & "; "
+                cmd.Parameters.AddWithValue("@Mod" & NumParametro, If(unProducto.Modificadores, ""))
+                cmd.Parameters.AddWithValue("@Cod" & NumParametro, If(unProducto.CodigosModificadores, ""))
                 NumParametro += 1
             End If
         Next
@@ -1484,8 +1478,8 @@ Public Class Comandas
                 cmd.ExecuteNonQuery()
             End If
 
-            Cuenta &= "SELECT @IdPrincipal"
-            cmd.CommandText = Cuenta
+            Consulta &= "SELECT @IdPrincipal"
+            cmd.CommandText = Consulta
 
             IdComandaPrincipal = cmd.ExecuteScalar
 
@@ -1518,7 +1512,7 @@ Public Class Comandas
             End If
         Catch ex As Exception
             LogErrores.EscribeError("Error EditaPaquete" & vbCrLf & ex.Message, "O")
-            EstaRespuesta.MensajeError = "Error al agregar producto !!!" & vbCrLf & ex.Message & "\n" & Cuenta
+            EstaRespuesta.MensajeError = "Error al agregar producto !!!" & vbCrLf & ex.Message & "\n" & Consulta
         Finally
             SumaMesa(EsteIdMesa)
 
@@ -1563,11 +1557,11 @@ Public Class Comandas
         Dim IdCaja As Integer = 0
         miMesa.TraeCaja(EsteIdMesa, 0, IdCaja)
 
-        Dim Cuenta As String = ""
-        Dim Este As Integer
+        Dim Consulta As String = ""
+        Dim NumComanda As Integer
         ' The copy gets the table's current unsent ticket number, and it keeps the Tiempo and
         ' Persona of the original rows.
-        Este = TraeNumeroDeComanda(EsteIdMesa, NuevaComanda)
+        NumComanda = TraeNumeroDeComanda(EsteIdMesa, NuevaComanda)
 
         cmd.Connection = conn
 
@@ -1579,33 +1573,33 @@ Public Class Comandas
             conn.Open()
 
             r = cmd.ExecuteReader
-            Cuenta = ""
+            Consulta = ""
             If r.HasRows Then
                 While r.Read
                     ' The main row is copied with its Precio, Monto, IVA and IEPS but with
-                    ' Cantidad 1. Cuenta is assigned here, not appended, so the batch starts with
+                    ' Cantidad 1. Consulta is assigned here, not appended, so the batch starts with
                     ' this row.
                     If r("IdComandaPaquete") = 0 Then
-                        Cuenta = "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
+                        Consulta = "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
                                                         "Precio, Descuento, Monto, IVA, IEPS, " & _
                                                         "IdEmpleado, QueHizo, AQueHora, Tiempo, Persona, Enviada, " & _
                                                         "Modificadores, CodigosModificadores, EsPaquete, IdComandaPaquete ) " & _
-                                                    "VALUES( " & EsteIdMesa & "," & Este & ", " & r("IdProducto") & ", 1, " & _
+                                                    "VALUES( " & EsteIdMesa & "," & NumComanda & ", " & r("IdProducto") & ", 1, " & _
                                                     r("Precio") & ", 0, " & r("Monto") & ", " & _
                                                     r("IVA") & ", " & r("IEPS") & ", " & IdEmpleado & ", 0, GETDATE(), " & _
                                                     r("Tiempo") & ", " & r("Persona") & ", GETDATE(), " & _
                                                     "'', '', " & "1, 0 );"
 
-                        Cuenta &= "DECLARE @IdPrincipal int; " & _
+                        Consulta &= "DECLARE @IdPrincipal int; " & _
                                     "SELECT @IdPrincipal = SCOPE_IDENTITY(); "
                     Else
                         ' Children are copied at zero price with their quantities. Their modifiers
                         ' go through @ParN, two per child, in reading order.
-                        Cuenta &= "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
+                        Consulta &= "INSERT Comandas(IdMesa, NumComanda, IdProducto, Cantidad, " & _
                                                         "Precio, Descuento, Monto, IVA, IEPS, " & _
                                                         "IdEmpleado, QueHizo, AQueHora, Tiempo, Persona, Enviada, " & _
                                                         "Modificadores, CodigosModificadores, EsPaquete, IdComandaPaquete ) " & _
-                                                    "VALUES( " & EsteIdMesa & "," & Este & ", " & r("IdProducto") & ", " & r("Cantidad") & ", " & _
+                                                    "VALUES( " & EsteIdMesa & "," & NumComanda & ", " & r("IdProducto") & ", " & r("Cantidad") & ", " & _
                                                     "0, 0, 0, 0, 0, " & IdEmpleado & ", 0, GETDATE(), " & _
                                                     r("Tiempo") & ", " & r("Persona") & ", GETDATE(), " & _
                                                     "@Par" & valores.Count & ", @Par" & valores.Count + 1 & ", " & _
@@ -1621,11 +1615,11 @@ Public Class Comandas
             For n As Integer = 0 To valores.Count - 1
                 cmd.Parameters.AddWithValue("@Par" & n, valores(n))
             Next
-            cmd.CommandText = Cuenta
+            cmd.CommandText = Consulta
             cmd.ExecuteNonQuery()
         Catch ex As Exception
             LogErrores.EscribeError("Error RepitePaquete" & vbCrLf & ex.Message, "O")
-            EstaRespuesta.MensajeError = "Error al repetir paquete !!!" & vbCrLf & ex.Message & "\n" & Cuenta
+            EstaRespuesta.MensajeError = "Error al repetir paquete !!!" & vbCrLf & ex.Message & "\n" & Consulta
         Finally
             SumaMesa(EsteIdMesa)
 
@@ -1708,11 +1702,11 @@ Public Class Comandas
         Dim ieps As Double = 0
         Dim cantidad As Double = 0
         Dim descuento As Double = 0
-        Dim m As Double = 0
-        Dim v As Double = 0
-        Dim x As Double = 0
-        Dim can As Double = 0
-        Dim d As Double = 0
+        Dim montoPorPersona As Double = 0
+        Dim ivaPorPersona As Double = 0
+        Dim iepsPorPersona As Double = 0
+        Dim cantidadPorPersona As Double = 0
+        Dim descuentoPorPersona As Double = 0
         Try
             conn.Open()
             conn1.Open()
@@ -1726,21 +1720,21 @@ Public Class Comandas
                     descuento = r("Descuento")
                     ' Each share is rounded to two decimals. Example: Monto 100 among 3 people
                     ' gives 33.33, 33.33 and 33.34, and Cantidad 1 gives 0.33, 0.33 and 0.34.
-                    m = Math.Round(monto / Personas, 2) 'Monto
-                    v = Math.Round(iva / Personas, 2) 'IVA
-                    x = Math.Round(ieps / Personas, 2) 'IEPS
-                    can = Math.Round(r("Cantidad") / Personas, 2)
-                    d = Math.Round(r("Descuento") / Personas, 2) 'Descuento
+                    montoPorPersona = Math.Round(monto / Personas, 2)
+                    ivaPorPersona = Math.Round(iva / Personas, 2)
+                    iepsPorPersona = Math.Round(ieps / Personas, 2)
+                    cantidadPorPersona = Math.Round(r("Cantidad") / Personas, 2)
+                    descuentoPorPersona = Math.Round(r("Descuento") / Personas, 2)
                     ' The last person gets whatever is still left instead of the rounded share, so
                     ' the shares always add back to the original Monto, IVA, IEPS, Cantidad and
                     ' Descuento.
                     For b As Integer = 0 To Personas - 1
                         If b = Personas - 1 Then
-                            m = monto
-                            v = iva
-                            x = ieps
-                            can = cantidad
-                            d = descuento
+                            montoPorPersona = monto
+                            ivaPorPersona = iva
+                            iepsPorPersona = ieps
+                            cantidadPorPersona = cantidad
+                            descuentoPorPersona = descuento
                         End If
 
                         ' Each share is an INSERT ... SELECT copy of the original row, so the
@@ -1751,8 +1745,8 @@ Public Class Comandas
                                             "INSERT INTO Comandas(IdMesa, NumComanda, IdProducto, Cantidad, Precio, " & _
                                             "Descuento, Monto, IVA, IdEmpleado, QueHizo, AQueHora, Modificadores, " & _
                                             "Tiempo, CodigosModificadores, Persona, IEPS, EsPaquete, IdComandaPaquete) " & _
-                                            "SELECT " & IdMesa & "," & r("NumComanda") & ", IdProducto, " & can & ", Precio, " & _
-                                            d & ", " & m & ", " & v & " , " & _
+                                            "SELECT " & IdMesa & "," & r("NumComanda") & ", IdProducto, " & cantidadPorPersona & ", Precio, " & _
+                                            descuentoPorPersona & ", " & montoPorPersona & ", " & ivaPorPersona & " , " & _
                                             IdEmpleado & ", QueHizo, GETDATE(), "
                         ' Only the first share keeps Modificadores and CodigosModificadores. The
                         ' other shares get empty strings but keep Tiempo.
@@ -1761,7 +1755,7 @@ Public Class Comandas
                         Else
                             cmd1.CommandText &= "'',Tiempo,'', "
                         End If
-                        cmd1.CommandText &= EntrePersonas(b) & ", " & x & ", EsPaquete, IdComandaPaquete FROM Comandas " & _
+                        cmd1.CommandText &= EntrePersonas(b) & ", " & iepsPorPersona & ", EsPaquete, IdComandaPaquete FROM Comandas " & _
                                             "WHERE IdComanda = " & IdComanda & "; SELECT @Id = SCOPE_IDENTITY(); "
                         ' Package children are copied only once, under the first share, with their
                         ' full quantities. They point to that share through @Id, taken from
@@ -1779,11 +1773,11 @@ Public Class Comandas
 
                         ' After every insert these variables hold the amount not yet handed out.
                         ' Only the last pass reads them.
-                        monto = monto - m
-                        iva = iva - v
-                        ieps = ieps - x
-                        cantidad = cantidad - can
-                        descuento = descuento - d
+                        monto = monto - montoPorPersona
+                        iva = iva - ivaPorPersona
+                        ieps = ieps - iepsPorPersona
+                        cantidad = cantidad - cantidadPorPersona
+                        descuento = descuento - descuentoPorPersona
                     Next
                 End While
                 r.Close()
@@ -1852,13 +1846,13 @@ Public Class Comandas
             cmd.CommandText = "SELECT MAX(Persona) FROM Comandas WHERE IdMesa = " & IdMesa
             cmd.Connection = conn
 
-            Dim lapersona As Integer = 0
+            Dim ultimaPersona As Integer = 0
             Try
                 conn.Open()
-                lapersona = cmd.ExecuteScalar
+                ultimaPersona = cmd.ExecuteScalar
             Catch ex As Exception
                 LogErrores.EscribeError("Error SeparaCuentas" & vbCrLf & ex.Message, "O")
-                lapersona = 0
+                ultimaPersona = 0
             Finally
                 If conn.State = ConnectionState.Open Then
                     conn.Close()
@@ -1868,7 +1862,7 @@ Public Class Comandas
             ' Person 1 always stays on the original table. Each person from 2 up to the highest
             ' Persona found gets a new table. Example: persons 1 to 4 give three new tables. Error
             ' texts are appended, and an empty table gives no passes.
-            For p As Integer = 2 To lapersona
+            For p As Integer = 2 To ultimaPersona
                 EstaRespuesta.MensajeError &= EjecutaSeparaMesa(p, IdEmpleado, IdMesa)
             Next
         Else
@@ -2111,7 +2105,7 @@ Public Class Comandas
         'PRODUCTO PARA PONER UNOS MAS
         Dim PorCada As Integer = 0
         Dim PonUnosMas As Integer = 0
-        Dim Cuenta As String = ""
+        Dim laDescripcion As String = ""
 
         ' Only an active product with a Tipo 3 discount qualifies, and only when the shifted
         ' current time falls between HoraInicial and HoraFinal and DiasActivos enables the
@@ -2132,7 +2126,7 @@ Public Class Comandas
                 While r1.Read
                     PorCada = r1("EnLaCompra")
                     PonUnosMas = r1("gratis")
-                    Cuenta = r1("DescripcionDescuento")
+                    laDescripcion = r1("DescripcionDescuento")
 
                     ' The counting window runs from HoraInicial to HoraFinal on the parameter 6
                     ' date. When the end hour is earlier than the start hour, the end moves to the
@@ -2240,7 +2234,7 @@ Public Class Comandas
 
         If Agregar > 0 Then
             cmd1.Parameters.Clear()
-            cmd1.Parameters.AddWithValue("@Descripcion", vbCrLf & Cuenta & vbCrLf)
+            cmd1.Parameters.AddWithValue("@Descripcion", vbCrLf & laDescripcion & vbCrLf)
             For y As Integer = 1 To Agregar
                 Try
                     ' Each free unit is a one-unit copy of the row just added (idComanda).
