@@ -94,7 +94,7 @@ Public Class Clientes
         Comm.Connection = ConexionCyravan
         ' A row is listed if its phone is non-blank after trimming, or if Nombre or Apellidos is
         ' non-null. A row with a blank phone and both names null is skipped.
-        Comm.CommandText() = "SELECT * FROM Clientes WHERE (Telefono IS NOT NULL AND LEN(LTRIM(RTRIM(Telefono))) > 0) OR Nombre IS NOT NULL OR Apellidos IS NOT NULL "
+        Comm.CommandText = "SELECT * FROM Clientes WHERE (Telefono IS NOT NULL AND LEN(LTRIM(RTRIM(Telefono))) > 0) OR Nombre IS NOT NULL OR Apellidos IS NOT NULL "
         ' The list is replaced before the query runs. On a failure it keeps whatever rows were
         ' read before the error, possibly none.
         _ListaDeClientes = New List(Of Clientes)

@@ -39,8 +39,7 @@ Public Class Descuentos
     ''' converted column makes CInt/CStr/CDbl throw, which ends the read at that row.
     ''' </summary>
     Public Function TraeDescuentos() As List(Of Descuentos)
-        Dim Lista As List(Of Descuentos)
-        Lista = New List(Of Descuentos)
+        Dim Lista As New List(Of Descuentos)
         Dim conn As New Data.SqlClient.SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("CyravanConnectionString").ConnectionString)
         Dim cmd As New Data.SqlClient.SqlCommand
         Dim dr As Data.SqlClient.SqlDataReader = Nothing

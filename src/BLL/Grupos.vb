@@ -97,8 +97,8 @@ Public Class Grupos
             Dr = Cmd.ExecuteReader
             If Dr.HasRows Then
                 While Dr.Read
-                    Dim Grupos As New Grupos
-                    With Grupos.Grupo
+                    Dim UnGrupo As New Grupos
+                    With UnGrupo.Grupo
                         ' Only HoraInicial, HoraFinal and Color are checked for NULL; the schema
                         ' keeps the other columns NOT NULL.
                         .IdGrupo = CType(Dr("IdGrupo"), Integer)
@@ -111,7 +111,7 @@ Public Class Grupos
                         .DiasActivos = CType(Dr("DiasActivos"), String)
                         If Not IsDBNull(Dr("Color")) Then .Color = CType(Dr("Color"), Integer)
                     End With
-                    _ListaDeGrupos.Add(Grupos)
+                    _ListaDeGrupos.Add(UnGrupo)
                 End While
             End If
 

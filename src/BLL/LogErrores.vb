@@ -220,15 +220,15 @@ Public Module LogErrores
 
         Dim ExitoBulk As Boolean = True
         ' Failures to open either connection are not caught here and reach the caller.
-        Using ConnLocal As New SqlConnection(_ConnRemoto)
-            ConnLocal.Open()
+        Using ConnCentral As New SqlConnection(_ConnRemoto)
+            ConnCentral.Open()
 
 
-            Using ConnCentral As New SqlConnection(_EstaConn)
-                ConnCentral.Open()
+            Using ConnLocal As New SqlConnection(_EstaConn)
+                ConnLocal.Open()
 
                 Dim Cmd As New SqlCommand
-                Cmd.Connection = ConnCentral
+                Cmd.Connection = ConnLocal
                 ' The timeout is in seconds, not milliseconds: 120000 s is about 33 hours.
                 Cmd.CommandTimeout = 120000
 
@@ -243,12 +243,12 @@ Public Module LogErrores
                     ' If the read fails, the method leaves and nothing is copied or truncated.
                     Dr = Cmd.ExecuteReader
                 Catch ex As Exception
-                    If ConnCentral.State = ConnectionState.Open Then ConnCentral.Close()
+                    If ConnLocal.State = ConnectionState.Open Then ConnLocal.Close()
                     Exit Sub
                 End Try
 
                 ' Le insertamos el BackUp en la Centra con el BULK Tiene que ser misma estructura y tambien las mismas columnas 
-                Using BulkCopy As SqlBulkCopy = New SqlBulkCopy(ConnLocal.ConnectionString, SqlBulkCopyOptions.Default)
+                Using BulkCopy As SqlBulkCopy = New SqlBulkCopy(ConnCentral.ConnectionString, SqlBulkCopyOptions.Default)
                     ' The reader comes from _EstaConn and the rows are written to Errores on the
                     ' _ConnRemoto server. With no column mappings SqlBulkCopy matches columns by
                     ' position, so the SELECT order must match the destination table.
@@ -261,7 +261,7 @@ Public Module LogErrores
                         Dr.Close()
                     Catch ex As Exception
                         ExitoBulk = False
-                        If ConnLocal.State = ConnectionState.Open Then ConnLocal.Close()
+                        If ConnCentral.State = ConnectionState.Open Then ConnCentral.Close()
                         Dr.Close()
                     End Try
                     ' The local table is emptied only after a successful copy. If TRUNCATE fails,

@@ -274,7 +274,7 @@ Public Class Modificadores
     ''' IdModificador and every other field is blank. Products with no modifiers do not appear.
     ''' </summary>
     Public Function ProductosConModificadores() As List(Of SModificadoresConMaxMin)
-        Dim LP As New List(Of SModificadoresConMaxMin)
+        Dim Lista As New List(Of SModificadoresConMaxMin)
         ' COUNT(DISTINCT) counts a modifier once per product. For example, links to modifiers 3, 3
         ' and 7 give Cuantos = 2.
         cmd.CommandText = "SELECT MP.IdProducto, COUNT(DISTINCT M.IdModificador) as Cuantos 
@@ -315,7 +315,7 @@ Public Class Modificadores
 
                         .MaximoGrupo = 0
 
-                        LP.Add(EsteModificadorConMaxMin)
+                        Lista.Add(EsteModificadorConMaxMin)
 
                     End With
                 End While
@@ -331,7 +331,7 @@ Public Class Modificadores
             If conn.State = ConnectionState.Open Then conn.Close()
 
         End Try
-        Return LP
+        Return Lista
     End Function
 End Class
 End Namespace

@@ -204,8 +204,8 @@ Public Class Parametros
             elVersion = xmlreader.ReadElementString()
 
             'Comparamos las versiones
-            Dim Version1 As Integer = 0
-            Dim Version2 As Integer = 0
+            Dim VersionLocal As Integer = 0
+            Dim VersionWeb As Integer = 0
             Dim Temp As String = ""
 
 
@@ -218,12 +218,11 @@ Public Class Parametros
 
                 Temp &= Right("00" & NumeroVersion, 2)
             Next
-            Version1 = Version2
 
 
-            ' A non-numeric local version leaves Version1 at 0, so any numeric web version counts
+            ' A non-numeric local version leaves VersionLocal at 0, so any numeric web version counts
             ' as newer.
-            If IsNumeric(Temp) Then Version1 = CInt(Temp)
+            If IsNumeric(Temp) Then VersionLocal = CInt(Temp)
 
             Dim VersionesWeb As String() = elVersion.Split("."c)
             Temp = ""
@@ -233,9 +232,9 @@ Public Class Parametros
             Next
             ' A non-numeric web version throws here. The error is caught below and the flag stays
             ' "".
-            Version2 = CInt(Temp)
+            VersionWeb = CInt(Temp)
 
-            If Version1 < Version2 Then
+            If VersionLocal < VersionWeb Then
                 _ListaDeParametros.Find(Function(x) x.Parametro.IdParametro = -1).Parametro.Valor = "S"
 
             End If

@@ -132,8 +132,7 @@ Public Class Productos
         Dim Descuento As Double = 0
         Dim M = New Mesas
         Dim Par As New Parametros
-        Dim ListaParametros As New List(Of Parametros)
-        ListaParametros = Par.ListaDeParametros
+        Dim ListaParametros As List(Of Parametros) = Par.ListaDeParametros
         ' The parameter value is appended to a fixed date, so it must hold a time the current
         ' culture parses, such as 08:00. ListaParametros must hold at least five entries. A
         ' failure here happens before the Try, so the caller gets the exception.
@@ -277,8 +276,7 @@ Public Class Productos
         Dim Descuento As Double = 0
         Dim M = New Mesas
         Dim Par As New Parametros
-        Dim ListaParametros As New List(Of Parametros)
-        ListaParametros = Par.ListaDeParametros
+        Dim ListaParametros As List(Of Parametros) = Par.ListaDeParametros
         Dim HoraMinima As DateTime = "2006-01-01 " & ListaParametros(3).Parametro.Valor
         Dim HoraMaxima As String = CDate("2006-01-01 " & ListaParametros(4).Parametro.Valor)
         Dim HoyDia As Integer = If(Now.DayOfWeek = DayOfWeek.Sunday, 7, CInt(Now.DayOfWeek))
