@@ -17,71 +17,71 @@ Public Class CyravanLocalWS
     End Function
     <WebMethod()> _
     Public Function TraeCajas() As List(Of BLL.Generales.Caja)
-        Dim LaCaja As New BLL.Generales
-        Dim Cajas As New List(Of BLL.Generales.Caja)
-        Cajas = LaCaja.TraeCajas
+        Dim General As New BLL.Generales
+        Dim Cajas As List(Of BLL.Generales.Caja)
+        Cajas = General.TraeCajas
         Return Cajas
     End Function
     <WebMethod()> _
     Public Function TraeMotivos() As List(Of BLL.Generales.SMotivos)
-        Dim LaCaja As New BLL.Generales
-        Dim Motivos As New List(Of BLL.Generales.SMotivos)
-        Motivos = LaCaja.TraeMotivos
+        Dim General As New BLL.Generales
+        Dim Motivos As List(Of BLL.Generales.SMotivos)
+        Motivos = General.TraeMotivos
         Return Motivos
     End Function
     <WebMethod()> _
     Public Function TraeEmpleados() As List(Of BLL.Empleados)
-        Dim Esteempleado As New BLL.Empleados
-        Dim Empleados As New List(Of BLL.Empleados)
-        Empleados = Esteempleado.ListaDeEmpleados
+        Dim EsteEmpleado As New BLL.Empleados
+        Dim Empleados As List(Of BLL.Empleados)
+        Empleados = EsteEmpleado.ListaDeEmpleados
         Return Empleados
     End Function
     <WebMethod()> _
     Public Function TraeGrupos(ByVal EstaFamilia As String) As List(Of BLL.Grupos)
         Dim ElGrupo As New BLL.Grupos
-        Dim Grupos As New List(Of BLL.Grupos)
+        Dim Grupos As List(Of BLL.Grupos)
         Grupos = ElGrupo.ListaDeGrupos(EstaFamilia)
         Return Grupos
     End Function
     <WebMethod()> _
         Public Function TraeFormasDePago() As List(Of BLL.FormasDePago)
         Dim LasFormas As New BLL.FormasDePago
-        Dim FormasDePago As New List(Of BLL.FormasDePago)
+        Dim FormasDePago As List(Of BLL.FormasDePago)
         FormasDePago = LasFormas.ListaDeFPago
         Return FormasDePago
     End Function
     <WebMethod()> _
     Public Function TraeParametros() As List(Of BLL.Parametros)
         Dim LosParametros As New BLL.Parametros
-        Dim Parametros As New List(Of BLL.Parametros)
+        Dim Parametros As List(Of BLL.Parametros)
         Parametros = LosParametros.ListaDeParametros
         Return Parametros
     End Function
     <WebMethod()> _
     Public Function TraePermisos(ByVal IdEmpleado As Integer) As List(Of BLL.Permisos)
         Dim ElPermiso As New BLL.Permisos
-        Dim Permisos As New List(Of BLL.Permisos)
+        Dim Permisos As List(Of BLL.Permisos)
         Permisos = ElPermiso(IdEmpleado)
         Return Permisos
     End Function
     <WebMethod()> _
     Public Function TraeClientes() As List(Of BLL.Clientes)
-        Dim ESteCliente As New BLL.Clientes
-        Dim Clientes As New List(Of BLL.Clientes)
-        Clientes = ESteCliente.ListaDeClientes
+        Dim EsteCliente As New BLL.Clientes
+        Dim Clientes As List(Of BLL.Clientes)
+        Clientes = EsteCliente.ListaDeClientes
         Return Clientes
     End Function
     <WebMethod()> _
     Public Function EditaCliente(ByVal IdCliente As Integer, ByVal Nombre As String, ByVal Apellidos As String, ByVal Telefono As String, ByVal Calle As String, ByVal Numero As String, ByVal NumeroInterior As String, ByVal EntreCalle1 As String, ByVal EntreCalle2 As String, ByVal Colonia As String, ByVal CP As String, ByVal Email As String, ByVal Observaciones As String) As String
-        Dim ESteCliente As New BLL.Clientes
+        Dim EsteCliente As New BLL.Clientes
         Dim Respuesta As String = ""
-        Respuesta = ESteCliente.EditaCliente(IdCliente, Nombre, Apellidos, Telefono, Calle, Numero, NumeroInterior, EntreCalle1, EntreCalle2, Colonia, CP, Email, Observaciones)
+        Respuesta = EsteCliente.EditaCliente(IdCliente, Nombre, Apellidos, Telefono, Calle, Numero, NumeroInterior, EntreCalle1, EntreCalle2, Colonia, CP, Email, Observaciones)
         Return Respuesta
     End Function
     <WebMethod()> _
     Public Function TraeProductos(ByVal CodigoSubGrupo As String) As List(Of BLL.Productos)
         Dim ElProducto As New BLL.Productos
-        Dim Productos As New List(Of BLL.Productos)
+        Dim Productos As List(Of BLL.Productos)
         Productos = ElProducto(CodigoSubGrupo)
         Return Productos
     End Function
@@ -89,7 +89,7 @@ Public Class CyravanLocalWS
     <WebMethod()> _
     Public Function TraeProductosDeUnPaquete(ByVal IdPaquete As Integer) As List(Of BLL.Productos.sProductosDeUnPaquete)
         Dim ElProducto As New BLL.Productos
-        Dim Productos As New List(Of BLL.Productos.sProductosDeUnPaquete)
+        Dim Productos As List(Of BLL.Productos.sProductosDeUnPaquete)
         Productos = ElProducto.ProductosDeUnPaquete(IdPaquete)
         Return Productos
     End Function
@@ -107,7 +107,7 @@ Public Class CyravanLocalWS
     <WebMethod()> _
         Public Function TraeProductosDeUnSubGrupo(ByVal CodigoSubGrupo As String) As List(Of BLL.Productos)
         Dim ElProducto As New BLL.Productos
-        Dim Productos As New List(Of BLL.Productos)
+        Dim Productos As List(Of BLL.Productos)
         Productos = ElProducto(CodigoSubGrupo)
         Return Productos
     End Function
@@ -120,23 +120,23 @@ Public Class CyravanLocalWS
     End Function
     <WebMethod()> _
           Public Function TraeCatalogoDePreciosEspeciales() As List(Of BLL.Productos.sPreciosEspecialesCatalogo)
-        Dim ElproductoConPrecioEspecial As New BLL.Productos
+        Dim ElProducto As New BLL.Productos
         Dim PreciosEspeciales As List(Of BLL.Productos.sPreciosEspecialesCatalogo)
-        PreciosEspeciales = ElproductoConPrecioEspecial.TraeCatalogoDePreciosEspeciales
+        PreciosEspeciales = ElProducto.TraeCatalogoDePreciosEspeciales
         Return PreciosEspeciales
     End Function
     <WebMethod()> _
               Public Function TraeDescuentos() As List(Of BLL.Descuentos)
-        Dim LosDescuentos As New List(Of BLL.Descuentos)
+        Dim LosDescuentos As List(Of BLL.Descuentos)
         Dim ElDescuento As New BLL.Descuentos
         LosDescuentos = ElDescuento.TraeDescuentos
         Return LosDescuentos
     End Function
     <WebMethod()> _
         Public Function Impresoras() As List(Of String)
-        Dim Impresora As New BLL.Comandas
-        Dim ListaImpresoras As New List(Of String)
-        ListaImpresoras = Impresora.VeImpresoras
+        Dim LaComanda As New BLL.Comandas
+        Dim ListaImpresoras As List(Of String)
+        ListaImpresoras = LaComanda.VeImpresoras
         Return ListaImpresoras
     End Function
     <WebMethod()> _
@@ -151,39 +151,38 @@ Public Class CyravanLocalWS
     End Function
         <WebMethod()> _
         Public Function LeeEstacionDeUnaMesa(ByVal Mesa As String) As Integer
-        Dim ElMesa As New BLL.Mesas
-        Dim EstaMesa As String = Mesa
-        Dim Mensaje As String = ""
-        Return ElMesa.TraeEstacionDeUnaMesa(EstaMesa, Mensaje)
+        Dim LaMesa As New BLL.Mesas
+        Dim Impresora As String = ""
+        Return LaMesa.TraeEstacionDeUnaMesa(Mesa, Impresora)
     End Function
     <WebMethod()> _
       Public Function TraeEstaciones() As List(Of BLL.Estaciones)
-        Dim ElMesa As New BLL.Mesas
-        Return ElMesa.TraeEstaciones
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.TraeEstaciones
     End Function
         <WebMethod()> _
         Public Function TraeCajaDeEstacion(ByVal esteIdMesa As Integer) As Integer
-        Dim ElMesa As New BLL.Mesas
-        Return ElMesa.TraeCajaDeEstacion(esteIdMesa)
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.TraeCajaDeEstacion(esteIdMesa)
     End Function
 
 
     <WebMethod()> _
       Public Function SiguienteEstacion() As Integer
-        Dim ElMesa As New BLL.Mesas
-        Return ElMesa.SiguienteEstacion
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.SiguienteEstacion
     End Function
 
     <WebMethod()> _
 Public Function ActualizaEstacion(ByVal esAlta As Integer, ByVal esBaja As Integer, ByVal idEstacion As Integer, ByVal descripcion As String, ByVal idCaja As Integer, ByVal impresoraCheques As String) As BLL.Mesas.RespuestaEstaciones
-        Dim ElMesa As New BLL.Mesas
-        Return ElMesa.ActualizaEstacion(esAlta, esBaja, idEstacion, descripcion, idCaja, impresoraCheques)
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.ActualizaEstacion(esAlta, esBaja, idEstacion, descripcion, idCaja, impresoraCheques)
     End Function
 
     <WebMethod()> _
     Public Function ActualizaEstacionMesa(ByVal esBaja As Integer, ByVal idEstacion As Integer, ByVal mesa As String, ByVal idEstacionMesa As Integer) As BLL.Mesas.RespuestaEstaciones
-        Dim ElMesa As New BLL.Mesas
-        Return ElMesa.ActualizaEstacionMesa(esBaja, idEstacion, mesa, idEstacionMesa)
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.ActualizaEstacionMesa(esBaja, idEstacion, mesa, idEstacionMesa)
     End Function
 
     <WebMethod()> _
@@ -193,15 +192,15 @@ Public Function ActualizaEstacion(ByVal esAlta As Integer, ByVal esBaja As Integ
     End Function
     <WebMethod()> _
         Public Function TraeMesasActivas(ByVal IdEmpleado As Integer) As List(Of BLL.Mesas)
-        Dim ESaMesa As New BLL.Mesas
-        Dim Mesas As New List(Of BLL.Mesas)
-        Mesas = ESaMesa.ListaDeMesas(IdEmpleado)
+        Dim LaMesa As New BLL.Mesas
+        Dim Mesas As List(Of BLL.Mesas)
+        Mesas = LaMesa.ListaDeMesas(IdEmpleado)
         Return Mesas
     End Function
     <WebMethod()> _
         Public Function TraeUnaMesa(ByVal IdMesa As Integer) As BLL.Mesas.SMesa
-        Dim ESaMesa As New BLL.Mesas
-        Return ESaMesa.LeeUnaMesa(IdMesa)
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.LeeUnaMesa(IdMesa)
     End Function
     <WebMethod()> _
     Public Function NuevaMesa(ByVal Mesa As String, ByVal Personas As Integer, ByVal IdEmpleado As Integer, ByVal IdCliente As Integer, ByVal IdPrecioEspecial As Integer) As BLL.Mesas.RespuestaMesa
@@ -237,18 +236,14 @@ Public Function ActualizaEstacion(ByVal esAlta As Integer, ByVal esBaja As Integ
 
         <WebMethod()> _
           Public Function MeteDescuento(ByVal IdMesa As Integer, ByVal StatusMesa As Integer, ByVal NumCheque As Integer, ByVal IdDescuento As Integer, ByVal Tipo As Integer, ByVal Descuento As Double, ByVal IdMotivo As Integer, ByVal IdEmpleado As Integer) As BLL.Mesas.RespuestaMesa
-        Dim LaRespuesta As BLL.Mesas.RespuestaMesa = New BLL.Mesas.RespuestaMesa
         Dim LaMesa As New BLL.Mesas
-        LaRespuesta = LaMesa.MeteDescuento(IdMesa, StatusMesa, NumCheque, IdDescuento, Tipo, Descuento, IdMotivo, IdEmpleado)
-        Return LaRespuesta
+        Return LaMesa.MeteDescuento(IdMesa, StatusMesa, NumCheque, IdDescuento, Tipo, Descuento, IdMotivo, IdEmpleado)
     End Function
 
     <WebMethod()> _
         Public Function MetePropina(ByVal IdMesa As Integer, ByVal StatusMesa As Integer, ByVal NumCheque As Integer, ByVal porcentajePropina As Double) As BLL.Mesas.RespuestaMesa
-        Dim LaRespuesta As BLL.Mesas.RespuestaMesa = New BLL.Mesas.RespuestaMesa
         Dim LaMesa As New BLL.Mesas
-        LaRespuesta = LaMesa.MetePropina(IdMesa, StatusMesa, NumCheque, porcentajePropina)
-        Return LaRespuesta
+        Return LaMesa.MetePropina(IdMesa, StatusMesa, NumCheque, porcentajePropina)
     End Function
 
     <WebMethod()> _
@@ -269,32 +264,32 @@ Public Function ActualizaEstacion(ByVal esAlta As Integer, ByVal esBaja As Integ
 
     <WebMethod()> _
 Public Function ImpresionCheque(ByVal IdMesa As Integer, ByVal formatoCheque As String, ByVal PorPersona As Boolean, ByVal moneda As String) As String
-        Dim General As New BLL.Mesas
-        ImpresionCheque = General.ChequeEnHTML(IdMesa, PorPersona)
+        Dim LaMesa As New BLL.Mesas
+        ImpresionCheque = LaMesa.ChequeEnHTML(IdMesa, PorPersona)
     End Function
 
     <WebMethod()> _
 Public Function ImpresionChequePDF(ByVal IdMesa As Integer, ByVal formatoCheque As String, ByVal PorPersona As Boolean, ByVal moneda As String) As String
-        Dim General As New BLL.Mesas
-        ImpresionChequePDF = General.ChequeEnPDF(IdMesa, PorPersona)
+        Dim LaMesa As New BLL.Mesas
+        ImpresionChequePDF = LaMesa.ChequeEnPDF(IdMesa, PorPersona)
     End Function
 
     <WebMethod()> _
 Public Function ImpresionChequePNG(ByVal IdMesa As Integer, ByVal formatoCheque As String, ByVal PorPersona As Boolean, ByVal moneda As String) As String
-        Dim General As New BLL.Mesas
-        ImpresionChequePNG = General.ChequeEnPNG(IdMesa, PorPersona)
+        Dim LaMesa As New BLL.Mesas
+        ImpresionChequePNG = LaMesa.ChequeEnPNG(IdMesa, PorPersona)
     End Function
 
     <WebMethod()> _
     Public Function QRMenuDigital(ByVal IdMesa As Integer, ByVal Imprime As Boolean) As String
-        Dim General As New BLL.Mesas
-        QRMenuDigital = General.ImprimeQRMenuDigital(IdMesa, Imprime)
+        Dim LaMesa As New BLL.Mesas
+        QRMenuDigital = LaMesa.ImprimeQRMenuDigital(IdMesa, Imprime)
     End Function
 
     <WebMethod()> _
         Public Function TraePagosDeUnaMesa(ByVal IdMesa As Integer) As List(Of PagosDeUnaMesa)
-        Dim LosPagos As New BLL.Mesas
-        Return LosPagos.TraePagosDeUnaMesa(IdMesa)
+        Dim LaMesa As New BLL.Mesas
+        Return LaMesa.TraePagosDeUnaMesa(IdMesa)
     End Function
     <Serializable()> _
     Public Class PagosDeUnaMesa
@@ -314,14 +309,14 @@ Public Function ImpresionChequePNG(ByVal IdMesa As Integer, ByVal formatoCheque 
 
     <WebMethod()> _
     Public Function PagaMesa(ByVal PagosDeLaMesa() As PagosDeUnaMesa) As String
-        Dim LosPagos As New BLL.Mesas
-        Dim Resultado As String = LosPagos.PagaMesa(PagosDeLaMesa)
+        Dim LaMesa As New BLL.Mesas
+        Dim Resultado As String = LaMesa.PagaMesa(PagosDeLaMesa)
         Return Resultado
     End Function
     <WebMethod()> _
     Public Function EnviaCuentaPorMail(ByVal ListaDeMails As String, ByVal IdMesa As Integer) As String
-        Dim ElManager As New BLL.Generales
-        Return ElManager.EnviaChequePorMail(ListaDeMails, IdMesa)
+        Dim General As New BLL.Generales
+        Return General.EnviaChequePorMail(ListaDeMails, IdMesa)
     End Function
     <WebMethod()> _
         Public Function AvisosACocina(ByVal IdMesa As Integer, ByVal Tiempo As Integer) As String
@@ -331,10 +326,10 @@ Public Function ImpresionChequePNG(ByVal IdMesa As Integer, ByVal formatoCheque 
 
     <WebMethod()> _
         Public Function TraeComandasDeUnaMesa(ByVal IdMesa As Integer) As List(Of BLL.Comandas)
-        Dim ESaMesa As New BLL.Comandas
-        Dim Mesas As New List(Of BLL.Comandas)
-        Mesas = ESaMesa(IdMesa)
-        Return Mesas
+        Dim LaComanda As New BLL.Comandas
+        Dim Comandas As List(Of BLL.Comandas)
+        Comandas = LaComanda(IdMesa)
+        Return Comandas
     End Function
     <Serializable()> _
     Public Class Paquete
@@ -352,13 +347,13 @@ Public Function ImpresionChequePNG(ByVal IdMesa As Integer, ByVal formatoCheque 
     End Function
     <WebMethod()> _
      Public Function MetePaquete(ByVal EsteIdMesa As Integer, ByVal EsteNumCheque As Integer, ByVal EsteStatusMesa As Integer, ByVal EsteIdComanda As Integer, ByVal IdEmpleado As Integer, ByVal Tiempo As Integer, ByVal Persona As Integer, ByVal ProductosDeUnPaquete() As Paquete, ByVal NuevaComanda As Boolean) As BLL.Comandas.RespuestaComandas
-        Dim ElPaquete As New BLL.Comandas
-        Return ElPaquete.EditaPaquete(EsteIdMesa, EsteNumCheque, EsteStatusMesa, EsteIdComanda, IdEmpleado, Tiempo, Persona, ProductosDeUnPaquete, NuevaComanda)
+        Dim LaComanda As New BLL.Comandas
+        Return LaComanda.EditaPaquete(EsteIdMesa, EsteNumCheque, EsteStatusMesa, EsteIdComanda, IdEmpleado, Tiempo, Persona, ProductosDeUnPaquete, NuevaComanda)
     End Function
     <WebMethod()> _
         Public Function RepitePaquete(ByVal EsteIdMesa As Integer, ByVal EsteNumCheque As Integer, ByVal EsteStatusMesa As Integer, ByVal EsteIdComanda As Integer, ByVal IdEmpleado As Integer, ByVal NuevaComanda As Boolean) As BLL.Comandas.RespuestaComandas
-        Dim ElPaquete As New BLL.Comandas
-        Return ElPaquete.RepitePaquete(EsteIdMesa, EsteNumCheque, EsteStatusMesa, EsteIdComanda, IdEmpleado, NuevaComanda)
+        Dim LaComanda As New BLL.Comandas
+        Return LaComanda.RepitePaquete(EsteIdMesa, EsteNumCheque, EsteStatusMesa, EsteIdComanda, IdEmpleado, NuevaComanda)
     End Function
     <WebMethod()> _
 Public Function ModificaProducto(ByVal IdMesa As Integer, ByVal StatusMesa As Integer, ByVal NumCheque As Integer, ByVal IdComanda As Integer, ByVal IdEmpleado As Integer, ByVal Cantidad As Double, ByVal Monto As Double, ByVal Descuento As Double, ByVal Tiempo As Integer, ByVal Persona As Integer, ByVal Modificadores As String, ByVal CodigosModificadores As String, ByVal CantidadOriginal As Double, ByVal MontoOriginal As Double, ByVal TiempoOriginal As Integer, ByVal PersonaOriginal As Integer, ByVal ModificadoresOriginales As String, ByVal CodigosModificadoresOriginales As String, ByVal QueHizo As Integer, ByVal IdMotivo As Integer) As BLL.Comandas.RespuestaComandas
@@ -403,13 +398,13 @@ Public Function DivideProducto(ByVal IdMesa As Integer, ByVal StatusMesa As Inte
     End Function
     <WebMethod()> _
     Public Function ZaviaCargoHabitacion(ByVal FolioZavia As String, ByVal IdMesa As Integer, ByVal EstePago As Double, ByVal EstaPropina As Double, ByVal EsRefund As Boolean) As String
-        Dim LaComanda As New ZaviaClass
-        Return LaComanda.CargoAHabitacion(FolioZavia, IdMesa, EstePago, EstaPropina, EsRefund)
+        Dim EsteZavia As New ZaviaClass
+        Return EsteZavia.CargoAHabitacion(FolioZavia, IdMesa, EstePago, EstaPropina, EsRefund)
     End Function
     <WebMethod()> _
   Public Function ZaviaChecaHabitacionyTraeFolio(ByVal Habitacion As String) As ZaviaClass.RespuestaZavia
-        Dim LaComanda As New ZaviaClass
-        Return LaComanda.ExisteHabitacionyTraeFolio(Habitacion)
+        Dim EsteZavia As New ZaviaClass
+        Return EsteZavia.ExisteHabitacionyTraeFolio(Habitacion)
     End Function
     <WebMethod()> _
   Public Function Tablero(ByVal IdEmpleado As Integer) As BLL.DatosTablero

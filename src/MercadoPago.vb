@@ -2,7 +2,6 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.Net
-Imports System.Security.Authentication
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports DraraTor.CyravanDataSetTableAdapters
@@ -11,8 +10,6 @@ Imports Newtonsoft.Json
 
 Public Class MercadoPagoAPI
     Const NotifyUrl As String = "http://pos-notify.example/Admin/MercadoPagoWH.asp"
-    Const _Tls12 As SslProtocols = 3072
-    Const Tls12 As SecurityProtocolType = 3072
     Const FormatoIdMesa As String = "00000000"
     Const Patron As String = "[^a-zA-Z0-9]" ' Matches anything other than a letter or digit.
     Dim _baseUrl As String = If(System.Configuration.ConfigurationManager.AppSettings("MercadoPagoURL"), "https://api.mercadopago.com/")
@@ -22,7 +19,7 @@ Public Class MercadoPagoAPI
     Dim category As String = "null" ' A JSON value; no category is set for the point of sale.
 
     Sub New()
-        ServicePointManager.SecurityProtocol = Tls12
+        ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         Dim BllGenerales As New DraraTor.BLL.Generales
         Dim parametrosMP As Dictionary(Of String, String) = BllGenerales.TraeParametrosGenerales("MercadoPago")
         sponsor_id = parametrosMP("Sponsor_id")
@@ -30,7 +27,7 @@ Public Class MercadoPagoAPI
         Dim parametros As List(Of BLL.Parametros) = param.ListaDeParametros
         sucursal_id = param(401)
         CollectorId = param(401)
-        AccesToken = param(402)
+        AccessToken = param(402)
         sucursal_id = TraeIdSucursal(param(405))
     End Sub
 
@@ -42,7 +39,7 @@ Public Class MercadoPagoAPI
             _baseUrl = value
         End Set
     End Property
-    Public Property AccesToken() As String
+    Public Property AccessToken() As String
         Get
             Return _accessToken
         End Get
@@ -221,13 +218,12 @@ Public Class MercadoPagoAPI
 
     Public Function TraeIdSucursal(ByVal nombreSucursal) As Integer
 
-        Dim urlName As String = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccesToken
+        Dim urlName As String = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccessToken
         Dim resultados = EjecutaGET(urlName)
-        Dim idSucursal As Integer
-        idSucursal = 0
+        Dim idSucursal As Integer = 0
 
         Dim cantTotal As Integer = 0
-        Dim CantPaginas As Integer = 0
+        Dim cantRevisados As Integer = 0
         Dim Pagina As Integer = 0
         Dim Limit As Integer = 0
         Dim cantRead As Integer = 0
@@ -240,7 +236,7 @@ Public Class MercadoPagoAPI
             End If
         End If
         If cantTotal > Limit Then
-            urlName = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccesToken & "&limit=" & cantTotal
+            urlName = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccessToken & "&limit=" & cantTotal
 
 
             resultados = EjecutaGET(urlName)
@@ -249,12 +245,12 @@ Public Class MercadoPagoAPI
             End If
         End If
 
-        While CantPaginas < cantTotal
+        While cantRevisados < cantTotal
             If resultados("results") IsNot Nothing Then
                 If resultados("results").count > 0 Then
                     For c As Integer = 0 To resultados("results").count - 1
                         If resultados("results")(c) IsNot Nothing AndAlso resultados("results")(c)("name") IsNot Nothing Then
-                            CantPaginas += 1
+                            cantRevisados += 1
                             cantRead += 1
                             If resultados("results")(c)("name") = nombreSucursal Then
                                 If resultados("results")(c)("id") IsNot Nothing Then
@@ -270,7 +266,7 @@ Public Class MercadoPagoAPI
             End If
             If cantRead = Limit Then
                 Pagina += 1
-                urlName = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccesToken & "&offset=" & Pagina * Limit
+                urlName = "users/" & CollectorId & "/stores/search?name=" & nombreSucursal & "&access_token=" & AccessToken & "&offset=" & Pagina * Limit
                 resultados = EjecutaGET(urlName)
                 cantRead = 0
             End If
@@ -288,7 +284,7 @@ Public Class MercadoPagoAPI
                                        "     ""category"": " & category & "," &
                                        "     ""store_id"": """ & sucursal_id & """," &
                                        "     ""external_id"": """ & mesa & """ }"
-        Dim urlName As String = "pos?external_id=" & mesa & "&access_token=" & AccesToken
+        Dim urlName As String = "pos?external_id=" & mesa & "&access_token=" & AccessToken
         Dim resultado As Object = EjecutaGET(urlName)
 
         If resultado("error") Is Nothing Then
@@ -315,7 +311,7 @@ Public Class MercadoPagoAPI
         Dim ordenJson As String = JsonConvert.SerializeObject(ordeninit)
         Dim headersAdicionales As New Dictionary(Of String, String)
         headersAdicionales.Add("X-Ttl-Store-Preference", Tiempo.ToString)
-        Dim urlName As String = "mpmobile/instore/qr/" & CollectorId & "/" & mesa & "?access_token=" & AccesToken
+        Dim urlName As String = "mpmobile/instore/qr/" & CollectorId & "/" & mesa & "?access_token=" & AccessToken
         Dim resultado As Object = EjecutaPOST(urlName, ordenJson, headersAdicionales)
 
         Console.WriteLine("------------------" & resultado.ToString())
@@ -324,7 +320,7 @@ Public Class MercadoPagoAPI
 
     Public Function OrdenVigente(ByVal mesa As String) As Boolean
         mesa = Regex.Replace(mesa, Patron, "")
-        Dim urlName As String = "pos?access_token=" & AccesToken & "&external_id=" & mesa
+        Dim urlName As String = "pos?access_token=" & AccessToken & "&external_id=" & mesa
         Dim orden As Object = EjecutaGET(urlName)
         Console.WriteLine("------------------" & orden.ToString())
 
@@ -333,7 +329,7 @@ Public Class MercadoPagoAPI
             Return False
         Else
             Dim qr_id As String = orden("results")(0)("id")
-            urlName = "mpmobile/instore/qr/" & qr_id & "?access_token=" & AccesToken
+            urlName = "mpmobile/instore/qr/" & qr_id & "?access_token=" & AccessToken
             orden = EjecutaGET(urlName)
             Return orden("error") Is Nothing
         End If
@@ -378,7 +374,7 @@ Public Class MercadoPagoAPI
 
     Public Function EliminaOrdenParaElQR(ByVal mesa As String)
         mesa = Regex.Replace(mesa, Patron, "")
-        Dim urlName As String = "mpmobile/instore/qr/" & CollectorId & "/" & mesa & "?access_token=" & AccesToken
+        Dim urlName As String = "mpmobile/instore/qr/" & CollectorId & "/" & mesa & "?access_token=" & AccessToken
         Dim resultado As Object = EjecutaDELETE(urlName)
         If resultado IsNot Nothing Then
             Console.WriteLine("------------------" & resultado.ToString())

@@ -64,7 +64,7 @@ Public Class OlaPago
 
 
     Function BuscaPagos(idmesa As Integer) As CyravanDataSet.PagosDataTable
-        Dim ta = New CyravanDataSet.PagosDataTable
+        Dim losPagos As New CyravanDataSet.PagosDataTable
 
 
         Dim cn As New SqlConnection(My.Settings.CyravanParametros)
@@ -80,14 +80,14 @@ Public Class OlaPago
             drd = cmd.ExecuteReader
             If drd.HasRows Then
                 Do While drd.Read
-                    Dim newRow As CyravanDataSet.PagosRow = ta.NewPagosRow
+                    Dim newRow As CyravanDataSet.PagosRow = losPagos.NewPagosRow
                     newRow.IdMesa = idmesa
                     newRow.IdFPago = 0
                     newRow.Monto = drd("subtotal")
                     newRow.Propina = drd("tip")
                     newRow.OperacionTarjeta = Left(drd("payment_id"), 100)
 
-                    ta.AddPagosRow(newRow)
+                    losPagos.AddPagosRow(newRow)
 
                 Loop
                 drd.Close()
@@ -98,7 +98,7 @@ Public Class OlaPago
             If cn.State = ConnectionState.Open Then cn.Close()
         End Try
 
-        Return ta
+        Return losPagos
     End Function
 
     Sub AvisoPago(idMesa As Integer, formaDePago As String, MontoSinPropina As Double, Propina As Double, mesa As String)

@@ -24,14 +24,14 @@ Public Class Tr3scoClass
 
     Public Sub New()
         Dim losParams As New BLL.Parametros()
-        LosParametros = CType(losParams.ListaDeParametros, List(Of BLL.Parametros))
+        LosParametros = losParams.ListaDeParametros
 
         ' These configuration values replace the field defaults when the object is built.
-        BaseUrl = CStr(losParams(481)).Trim
-        branchId = CStr(losParams(485)).Trim
-        usuario = CStr(losParams(482)).Trim
-        pass = CStr(losParams(483)).Trim
-        appKey = CStr(losParams(484)).Trim
+        BaseUrl = losParams(481).Trim
+        branchId = losParams(485).Trim
+        usuario = losParams(482).Trim
+        pass = losParams(483).Trim
+        appKey = losParams(484).Trim
     End Sub
 
     Public Function GenereaQRPago(idMesa As Integer, total As Double, propina As Double) As String
@@ -42,7 +42,7 @@ Public Class Tr3scoClass
         Dim cuerpo = "{""BranchId"" : " & branchId & ",""OrderId"" : " & idMesa & ",""Total"" : " & total.ToString(CultureInfo.InvariantCulture) & ",""Tip"" : " & propina.ToString(CultureInfo.InvariantCulture) & "} "
         Dim metodo = "/Order/OrderExternalWS/GetPaymentQr"
 
-        Dim laRes2 = EjecutaPOST(metodo, cuerpo)
+        Dim respuesta = EjecutaPOST(metodo, cuerpo)
 
         ' The response text is empty after a failed call, so the error is checked before it is
         ' parsed.
@@ -53,7 +53,7 @@ Public Class Tr3scoClass
         End If
 
         ' The untyped result is indexed late-bound by property name.
-        Dim jsonResp = JsonConvert.DeserializeObject(laRes2)
+        Dim jsonResp = JsonConvert.DeserializeObject(respuesta)
 
         If jsonResp("Response") Is Nothing Then
             resp = "Error llamando a adomicil.io " & ErrorADomicilio
@@ -86,13 +86,13 @@ Public Class Tr3scoClass
     Public Sub CancelaOperacion(idmesa As Integer)
         Dim cuerpo = "{""BranchId"" : " & branchId & ",""OrderId"" : " & idmesa & "}"
         Dim metodo = "/Order/OrderExternalWS/CancelPaymentOrder"
-        Dim laRes2 = EjecutaPOST(metodo, cuerpo)
+        Dim respuesta = EjecutaPOST(metodo, cuerpo)
         If ErrorADomicilio.Length > 0 Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
             Exit Sub
         End If
 
-        Dim jsonResp = JsonConvert.DeserializeObject(laRes2)
+        Dim jsonResp = JsonConvert.DeserializeObject(respuesta)
 
         If jsonResp("Response") Is Nothing Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
@@ -112,10 +112,9 @@ Public Class Tr3scoClass
 
         Dim ds As CyravanDataSet.PagoPendienteDataTableDataTable
 
-        Dim TaSPP As CyravanDataSetTableAdapters.PagoPendienteTableAdapter
-        TaSPP = New CyravanDataSetTableAdapters.PagoPendienteTableAdapter()
+        Dim taPagoPendiente As New CyravanDataSetTableAdapters.PagoPendienteTableAdapter()
 
-        ds = TaSPP.GetData(idmesa)
+        ds = taPagoPendiente.GetData(idmesa)
         If ds.Rows.Count > 0 Then
             ' Only SaldoMonto is tested for DBNull, so SaldoPropina is read whenever SaldoMonto
             ' has a value. With no row, or a null balance, 0 is sent for both total and tip.
@@ -130,14 +129,14 @@ Public Class Tr3scoClass
 
         Dim metodo = "/Order/OrderExternalWS/UpdatePaymentOrder"
 
-        Dim laRes2 = EjecutaPOST(metodo, cuerpo)
+        Dim respuesta = EjecutaPOST(metodo, cuerpo)
 
         If ErrorADomicilio.Length > 0 Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
             Exit Sub
         End If
 
-        Dim jsonResp = JsonConvert.DeserializeObject(laRes2)
+        Dim jsonResp = JsonConvert.DeserializeObject(respuesta)
 
         If jsonResp("Response") Is Nothing Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
@@ -156,14 +155,14 @@ Public Class Tr3scoClass
 
         Dim cuerpo = "{""BranchId"" : " & branchId & ",""OrderId"" : " & idmesa & "} "
         Dim metodo = "/Order/OrderExternalWS/GetPaymentList"
-        Dim laRes2 = EjecutaPOST(metodo, cuerpo)
+        Dim respuesta = EjecutaPOST(metodo, cuerpo)
 
         If ErrorADomicilio.Length > 0 Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
             Return tablaPagos
         End If
 
-        Dim jsonResp = JsonConvert.DeserializeObject(laRes2)
+        Dim jsonResp = JsonConvert.DeserializeObject(respuesta)
 
         If jsonResp("Response") Is Nothing Then
             BLL.LogErrores.EscribeError("Error llamando a adomicil.io " & ErrorADomicilio, "O")
@@ -187,17 +186,17 @@ Public Class Tr3scoClass
 
         ' Each entry in PaymentList becomes one row in the returned in-memory table. The rows are
         ' not saved here.
-        For Each folder In jsonResp("Data")("PaymentList")
+        For Each elPago In jsonResp("Data")("PaymentList")
             Dim pago As CyravanDataSet.PagosRow
             pago = tablaPagos.NewPagosRow
 
             With pago
                 .IdMesa = idmesa
                 .IdFPago = 0
-                .Monto = CDec(folder("Amount"))
-                .Propina = CDec(folder("Tip"))
+                .Monto = CDec(elPago("Amount"))
+                .Propina = CDec(elPago("Tip"))
                 ' Left returns the whole string when the reference is shorter than 10 characters.
-                .OperacionTarjeta = Left(CStr(folder("Reference")), 10)
+                .OperacionTarjeta = Left(CStr(elPago("Reference")), 10)
             End With
 
             tablaPagos.AddPagosRow(pago)
@@ -213,7 +212,7 @@ Public Class Tr3scoClass
         Dim cuerpo = "{""BranchId"" : " & branchId & ",""OrderId"" : " & idmesa & ",""OrderPOSNumber"" : " + numCheque.ToString + ",""Total"" : " & totalDeLaMesa.ToString(CultureInfo.InvariantCulture) & ",""Tip"" : 0} "
         Dim metodo = "/Order/OrderExternalWS/GetCloseQr"
 
-        Dim laRes2 = EjecutaPOST(metodo, cuerpo)
+        Dim respuesta = EjecutaPOST(metodo, cuerpo)
 
         If ErrorADomicilio.Length > 0 Then
             resp = "Error llamando a adomicil.io " & ErrorADomicilio
@@ -221,7 +220,7 @@ Public Class Tr3scoClass
             Return resp
         End If
 
-        Dim jsonResp = JsonConvert.DeserializeObject(laRes2)
+        Dim jsonResp = JsonConvert.DeserializeObject(respuesta)
 
         If jsonResp("Response") Is Nothing Then
             resp = "Error llamando a adomicil.io " & ErrorADomicilio
@@ -262,9 +261,9 @@ Public Class Tr3scoClass
 
         web = CType(HttpWebRequest.Create(New Uri(url)), HttpWebRequest)
         web.Method = "POST"
-        web.ContentType = ("application/json")
+        web.ContentType = "application/json"
         web.KeepAlive = True
-        web.Accept = ("*/*")
+        web.Accept = "*/*"
 
         ' The Basic authentication value is the base64 of "usuario:pass" in UTF-8.
         Dim info As Byte() = Text.Encoding.UTF8.GetBytes(usuario & ":" & pass)

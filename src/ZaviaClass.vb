@@ -17,16 +17,16 @@ Public Class ZaviaClass
     Private ResultadoZavia As String = ""
     Private UsuarioZavia As String = ""
     Private PasswordZavia As String = ""
-    Private g As New BLL.Parametros
+    Private misParametros As BLL.Parametros
     Dim param As List(Of BLL.Parametros)
 
     Public Sub New()
 
-        g = New BLL.Parametros
-        param = g.ListaDeParametros
-        BaseUrl = g(471)
-        UsuarioZavia = g(472)
-        PasswordZavia = g(473)
+        misParametros = New BLL.Parametros
+        param = misParametros.ListaDeParametros
+        BaseUrl = misParametros(471)
+        UsuarioZavia = misParametros(472)
+        PasswordZavia = misParametros(473)
 
         ' Endpoint names are appended straight to BaseUrl, so it must end in "/". An empty URL
         ' parameter makes Substring throw here.
@@ -137,21 +137,21 @@ Public Class ZaviaClass
             Parametros = "{ ""Refunds"" : {"
         End If
 
-        Dim AComandas As New CyravanDataSetTableAdapters.MesasTableAdapter
-        Dim TVendidos As New CyravanDataSet.MesasDataTable
-        Dim ROrden As CyravanDataSet.MesasRow = Nothing
-        AComandas.FillByUnaMesa(TVendidos, IdMesa)
+        Dim AMesas As New CyravanDataSetTableAdapters.MesasTableAdapter
+        Dim TMesas As New CyravanDataSet.MesasDataTable
+        Dim RMesa As CyravanDataSet.MesasRow = Nothing
+        AMesas.FillByUnaMesa(TMesas, IdMesa)
 
-        If TVendidos.Rows.Count = 0 Then
+        If TMesas.Rows.Count = 0 Then
             Return "Error: Hubo un problema al recuperar la Mesa"
         End If
-        ROrden = TVendidos.Rows(0)
+        RMesa = TMesas.Rows(0)
 
         Parametros &= " ""Tip"": """ & EstaPropina & """, ""Courtesy"": ""0"", ""Products"": ["
         ' A payment that does not match the table total is sent as one summary line for the check
         ' rather than itemized products.
-        If EstePago <> ROrden.Total Then
-            Parametros &= "{""Code"": """ & ROrden.NumCheque & """, ""Concept"": ""AyB"", ""Description"": ""Pago parcial del cheque " & ROrden.NumCheque & """, ""UserCode"": """", ""PosReference"": """ & ROrden.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & EstePago & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
+        If EstePago <> RMesa.Total Then
+            Parametros &= "{""Code"": """ & RMesa.NumCheque & """, ""Concept"": ""AyB"", ""Description"": ""Pago parcial del cheque " & RMesa.NumCheque & """, ""UserCode"": """", ""PosReference"": """ & RMesa.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & EstePago & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
         Else
             Dim AProductos As New CyravanDataSetTableAdapters.ComandasTableAdapter
             Dim dtProductos As New CyravanDataSet.ComandasDataTable
@@ -176,7 +176,7 @@ Public Class ZaviaClass
                             ClaveAO = .Item("ABO")
                         End If
                     End If
-                    Detalle &= "{""Code"": """ & .IdProducto & """, ""Concept"": """ & ClaveAO & """, ""Description"": " & JsonConvert.ToString(.Modificadores) & ", ""UserCode"": """", ""PosReference"": """ & ROrden.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & .Monto & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
+                    Detalle &= "{""Code"": """ & .IdProducto & """, ""Concept"": """ & ClaveAO & """, ""Description"": " & JsonConvert.ToString(.Modificadores) & ", ""UserCode"": """", ""PosReference"": """ & RMesa.NumCheque & """, ""CurrencyCode"": ""MXN"", ""Amount"": """ & .Monto & """, ""Discount"": ""0"", ""FolioID"": """ & Folio & """ }"
                 End With
             Next
             Parametros &= Detalle
@@ -210,14 +210,14 @@ Public Class ZaviaClass
         Dim res As String = ""
         ' Parameter 475 must name an existing payment method. It is checked before charging so an
         ' accepted charge can always be recorded as a payment.
-        If g(475).Length = 0 Then
+        If misParametros(475).Length = 0 Then
             res = "No existe la forma de pago de cargo a habitación Zavia !!!"
             Return res
         End If
 
         Dim AFP As New CyravanDataSetTableAdapters.FPagosTableAdapter
         Dim fp As New CyravanDataSet.FPagosDataTable
-        AFP.FillByCodFPago(fp, g(475))
+        AFP.FillByCodFPago(fp, misParametros(475))
         If fp.Rows.Count = 0 Then
             res = "No existe la forma de pago de cargo a habitación Zavia !!!"
             Return res
@@ -230,12 +230,12 @@ Public Class ZaviaClass
         End If
 
         Dim pa As New CyravanDataSetTableAdapters.PagosTableAdapter
-        Dim Mes As New BLL.Mesas
+        Dim LaMesa As New BLL.Mesas
 
-        Dim draux As String = ""
-        Dim icaux As Integer = 0
-        Dim st As Integer = 0
-        Dim IdCaja As Integer = Mes.TraeCaja(draux, icaux, st)
+        Dim sinMesa As String = ""
+        Dim sinIdMesa As Integer = 0
+        Dim IdPrecioEspecial As Integer = 0
+        Dim IdCaja As Integer = LaMesa.TraeCaja(sinMesa, sinIdMesa, IdPrecioEspecial)
 
         ' The payment is recorded only after the service accepted the charge. The folio is kept as
         ' its reference.

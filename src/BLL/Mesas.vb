@@ -2513,7 +2513,7 @@ Public Class Mesas
 
                 Dim MPApi As New MercadoPagoAPI
                 MPApi.CollectorId = LeeParametro(401)
-                MPApi.AccesToken = LeeParametro(402)
+                MPApi.AccessToken = LeeParametro(402)
                 Dim preferenceID As Object = MPApi.GeneraCodigoQR(NombreDeMesa) 'genera el codigo QR y la aplicaion puede leer llamar la funcion para leer el pago 
 
                 If Not preferenceID Is Nothing AndAlso Not preferenceID("qr") Is Nothing Then ' Para que genere nuevamente la orden en caso de que ya se encuentre una orden con el mismo external_reference 
