@@ -1749,13 +1749,13 @@ Public Class Mesas
                     ' report and loaded from disk after that; deleting the file makes it be
                     ' written again.
                     If Not My.Computer.FileSystem.FileExists(Archivo) Then
-                        Dim g As CrystalDecisions.CrystalReports.Engine.ReportDocument = New ChequeFormasDePago
+                        Dim Plantilla As CrystalDecisions.CrystalReports.Engine.ReportDocument = New ChequeFormasDePago
                         If Not My.Computer.FileSystem.DirectoryExists(DirectorioReportes) Then
                             My.Computer.FileSystem.CreateDirectory(DirectorioReportes)
                         End If
-                        m.RevisaServidorCheque(g)
+                        m.RevisaServidorCheque(Plantilla)
                         Try
-                            g.SaveAs(Archivo, False)
+                            Plantilla.SaveAs(Archivo, False)
                         Catch Exc As Exception
                             LogErrores.EscribeError("Error al guardar cheque con Formas de pago !!! " & Exc.Message, "O")
                         End Try
@@ -2015,19 +2015,19 @@ Public Class Mesas
         ' embedded report. A failed save is reported, but loading is still tried.
         If Not My.Computer.FileSystem.FileExists(Archivo) Then
 
-            Dim g As CrystalDecisions.CrystalReports.Engine.ReportDocument
+            Dim Plantilla As CrystalDecisions.CrystalReports.Engine.ReportDocument
 
             If PorPersona Then
-                g = New ChequeTicketPorPersona
+                Plantilla = New ChequeTicketPorPersona
             Else
-                g = New ChequeTicket
+                Plantilla = New ChequeTicket
             End If
             If Not My.Computer.FileSystem.DirectoryExists(DirectorioReportes) Then
                 My.Computer.FileSystem.CreateDirectory(DirectorioReportes)
             End If
-            m.RevisaServidorCheque(g)
+            m.RevisaServidorCheque(Plantilla)
             Try
-                g.SaveAs(Archivo, False)
+                Plantilla.SaveAs(Archivo, False)
             Catch ex As Exception
                 RESULTA = "Error al guardar cheque !!! " & ex.Message
                 LogErrores.EscribeError(RESULTA, "O")
